@@ -119,7 +119,6 @@ Partial Public Class Form_Data
 
 #Region " PageDownloader AbortedEvent "
 
-    Private Delegate Sub PD_AbortedEvent(ByVal sender As Object, ByVal e As PageDownloaderAbortedEventArgs)
     ''' <summary>
     ''' Called on a downloader thread. BeginInvoke queues the work on the UI thread and returns
     ''' without waiting, so the downloader is never blocked by the form.
@@ -199,7 +198,6 @@ Partial Public Class Form_Data
 
 #Region " PageDownloader ProgressEvent "
 
-    Private Delegate Sub PD_ProgressEvent(ByVal sender As Object, ByVal e As PageDownloaderProgressEventArgs)
     Private Sub PD_ProgressEventHandler(ByVal sender As Object, ByVal e As PageDownloaderProgressEventArgs)
         BeginInvoke(New PD_ProgressEvent(AddressOf PD_DoProgressEvent), New Object() {sender, e})
     End Sub
@@ -248,7 +246,6 @@ Partial Public Class Form_Data
 
 #Region " PageDownloader FoundEvent "
 
-    Private Delegate Sub PD_FoundEvent(ByVal sender As Object, ByVal e As PageDownloaderFoundEventArgs)
     Private Sub PD_FoundEventHandler(ByVal sender As Object, ByVal e As PageDownloaderFoundEventArgs)
         BeginInvoke(New PD_FoundEvent(AddressOf PD_DoFoundEvent), New Object() {sender, e})
     End Sub
@@ -270,7 +267,6 @@ Partial Public Class Form_Data
 
 #Region " PageDownloader ErrorEvent "
 
-    Private Delegate Sub PD_ErrorEvent(ByVal sender As Object, ByVal e As PageDownloaderErrorEventArgs)
     Private Sub PD_ErrorEventHandler(ByVal sender As Object, ByVal e As PageDownloaderErrorEventArgs)
         BeginInvoke(New PD_ErrorEvent(AddressOf PD_DoErrorEvent), New Object() {sender, e})
     End Sub
@@ -295,7 +291,6 @@ Partial Public Class Form_Data
 
 #Region " FileDownloader ProgressEvent "
 
-    Private Delegate Sub FD_ProgressEvent(ByVal sender As Object, ByVal e As FileDownloaderProgressEventArgs)
     Private Sub FD_ProgressEventHandler(ByVal sender As Object, ByVal e As FileDownloaderProgressEventArgs)
         BeginInvoke(New FD_ProgressEvent(AddressOf FD_DoProgressEvent), New Object() {sender, e})
     End Sub
@@ -321,7 +316,6 @@ Partial Public Class Form_Data
 
 #Region " FileDownloader AbortedEvent "
 
-    Private Delegate Sub FD_AbortedEvent(ByVal sender As Object, ByVal e As FileDownloaderAbortedEventArgs)
     Private Sub FD_AbortedEventHandler(ByVal sender As Object, ByVal e As FileDownloaderAbortedEventArgs)
         BeginInvoke(New FD_AbortedEvent(AddressOf FD_DoAbortedEvent), New Object() {sender, e})
     End Sub
@@ -394,7 +388,6 @@ Partial Public Class Form_Data
 
 #Region " FileDownloader ReadyEvent "
 
-    Private Delegate Sub FD_ReadyEvent(ByVal sender As Object, ByVal e As FileDownloaderReadyEventArgs)
     Private Sub FD_ReadyEventHandler(ByVal sender As Object, ByVal e As FileDownloaderReadyEventArgs)
         BeginInvoke(New FD_ReadyEvent(AddressOf FD_DoReadyEvent), New Object() {sender, e})
     End Sub
@@ -462,7 +455,6 @@ Partial Public Class Form_Data
 
 #Region " FileDownloader ErrorEvent "
 
-    Private Delegate Sub FD_ErrorEvent(ByVal sender As Object, ByVal e As FileDownloaderErrorEventArgs)
     Private Sub FD_ErrorEventHandler(ByVal sender As Object, ByVal e As FileDownloaderErrorEventArgs)
         BeginInvoke(New FD_ErrorEvent(AddressOf FD_DoErrorEvent), New Object() {sender, e})
     End Sub
@@ -635,7 +627,7 @@ Partial Public Class Form_Data
 
     Private Sub MenuItem_Run_Search_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Run_Search.Click
 
-        DoMenuAction(MenuAction.Search)
+        DoMenuAction(Actions.Download)
 
     End Sub
 
@@ -690,7 +682,7 @@ Partial Public Class Form_Data
 #Region " Launch Downloads Menu Handler "
 
     Private Sub MenuItem_Launch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Launch.Click
-        DoMenuAction(MenuAction.Download)
+        DoMenuAction(Actions.Launch)
 
     End Sub
 

@@ -317,7 +317,7 @@ Partial Public Class Form_Data
 
 
     Private Sub MenuItem_Clear_Errors_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Clear_Errors.Click
-        DoMenuAction(MenuAction.RemoveAllErrors)
+        DoMenuAction(Actions.RemoveErrors)
     End Sub
 
 

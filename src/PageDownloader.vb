@@ -170,6 +170,71 @@ Partial Public Class PageDownloader
         PDThread.Start()
     End Sub
 
+    ''' <summary>
+    ''' Crawl controller: runs on PDThread and fetches the site level by level. Each level is the
+    ''' slice UrlArray(PriorLevelLastIndex) to UrlArray(LevelLastIndex); the links to follow that
+    ''' ThreadMessageHandler appends during a level make up the next one.
+    ''' </summary>
+    Private Sub StartThreadingDownload()
+        Dim ThreadArray(_NumberOfThreads - 1) As Threading.Thread
+        Dim i, x As Integer
+        ReDim _ThreadingPageDownloader(_NumberOfThreads - 1)
+
+        Do While CurrentLevel < _TotalLevels AndAlso Not AbortThreads
+            DownloadCounter = 0
+            For i = PriorLevelLastIndex To LevelLastIndex
+                If AbortThreads Then Exit For
+                ' Wait for a slot that is empty or holds a finished thread, as FileDownloader does.
+                Do
+                    For x = 0 To ThreadArray.GetUpperBound(0)
+                        If ThreadArray(x) Is Nothing OrElse Not ThreadArray(x).IsAlive Then Exit Do
+                    Next
+                    Threading.Thread.Sleep(1)
+                Loop
+                Dim Url, Page As String
+                Dim KnownUrls(), KnownFoundItems() As String
+                SyncLock lockUrlArray
+                    Url = UrlArray(i)
+                    Page = Pages(i)
+                    KnownUrls = UrlArray
+                End SyncLock
+                SyncLock lockFoundItems
+                    KnownFoundItems = FoundItems
+                End SyncLock
+                ' Links to follow are collected only when another level comes after this one.
+                Dim Downloader As New ThreadingPageDownloader(_DownloaderID, Page, Url, _LinkPatternToFind, _LinkPatternToFollow, _Retries, CurrentLevel < _TotalLevels - 1, _MinimumFileSize, _MaximumFileSize, _Timeout, KnownUrls, KnownFoundItems, _UserAgent, _IsRegex)
+                AddHandler Downloader.Message, AddressOf ThreadMessageHandler
+                AddHandler Downloader._Error, AddressOf ThreadErrorHandler
+                _ThreadingPageDownloader(x) = Downloader
+                ThreadArray(x) = New Threading.Thread(AddressOf Downloader.Start)
+                ThreadArray(x).Priority = Threading.ThreadPriority.Lowest
+                ThreadArray(x).Start()
+            Next
+            If AbortThreads Then
+                For x = 0 To _ThreadingPageDownloader.GetUpperBound(0)
+                    If Not _ThreadingPageDownloader(x) Is Nothing Then _ThreadingPageDownloader(x).AbortThread = True
+                Next
+            End If
+            ' The whole level is done before the next one starts, or before the end.
+            For x = 0 To ThreadArray.GetUpperBound(0)
+                If Not ThreadArray(x) Is Nothing Then ThreadArray(x).Join()
+            Next
+            SyncLock lockUrlArray
+                ' A level that added no url ends the crawl.
+                If UrlArray.GetUpperBound(0) = LevelLastIndex Then Exit Do
+                PriorLevelLastIndex = LevelLastIndex + 1
+                LevelLastIndex = UrlArray.GetUpperBound(0)
+            End SyncLock
+            CurrentLevel += 1
+        Loop
+
+        If AbortThreads AndAlso Not AbortThreadsAndUpdate Then
+            RaiseEvent Aborted(Me, New PageDownloaderAbortedEventArgs(_DownloaderID))
+        Else
+            RaiseEvent Ready(Me, New PageDownloaderReadyEventArgs(_DownloaderID, FoundItems, Errors, _SiteID, _LinkPatternToFollow, _LinkPatternToFind))
+        End If
+    End Sub
+
     Public Sub PauseDownload()
         If Not PDThread Is Nothing Then
             Try
