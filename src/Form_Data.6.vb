@@ -161,7 +161,11 @@ Partial Public Class Form_Data
                     TextBox_LinkPatternToFind.Enabled = True
                     NumericUpDown_LevelsToSeek.Enabled = True
                 End If
+                ' Mono's DataGrid cannot take the first row of an empty table while it is bound, so
+                ' the row is added with the bindings released.
+                ReleaseDatabindings()
                 _XmlDatabase.AddEmptySite()
+                SetDatabindings()
                 ' Moves the cursor to the last row, which is the one AddEmptySite just added.
                 DataGrid_Sites.CurrentRowIndex = _
                     DataGrid_Sites.BindingContext(DataGrid_Sites.DataSource, DataGrid_Sites.DataMember).Count - 1

@@ -1,0 +1,147 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs Form_Data as a user would: in a fresh working folder, on the test's own thread, whose
+''' messages it pumps. Message boxes are answered with the button named by Answer, and their
+''' captions are kept in Dialogs.
+''' </summary>
+Public Class Harness
+    Implements IDisposable
+
+    Public ReadOnly Folder As String
+    Public Form As Form_Data
+    Public Answer As String = "OK"
+    Public ReadOnly Dialogs As New List(Of String)
+    Private ReadOnly OldFolder As String
+    Private WithEvents DialogTimer As New System.Windows.Forms.Timer With {.Interval = 50}
+
+    Public Sub New()
+        OldFolder = Environment.CurrentDirectory
+        Folder = Path.Combine(Path.GetTempPath(), "wstest" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        Environment.CurrentDirectory = Folder
+        DialogTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the main window and waits until its database is ready.
+    ''' </summary>
+    Public Function Start() As Form_Data
+        Form = New Form_Data
+        Form.Show()
+        WaitReady()
+        Return Form
+    End Function
+
+    Public ReadOnly Property Data As DataSet
+        Get
+            Return CType(Form.DataGrid_Sites.DataSource, DataSet)
+        End Get
+    End Property
+
+    Public Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 30)
+        Dim Deadline As Date = Now.AddSeconds(Seconds)
+        Do Until Condition()
+            If Now > Deadline Then Throw New TimeoutException("Condition not met in " & Seconds & " s")
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the form is idle again after a background database job.
+    ''' </summary>
+    Public Sub WaitReady()
+        WaitFor(Function() Form.StatusBarPanel_Message.Text = "Ready" AndAlso Form.DataGrid_Sites.DataSource IsNot Nothing)
+    End Sub
+
+    Public Sub Click(ByVal Item As MenuItem)
+        Item.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Sub DialogTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles DialogTimer.Tick
+        For Each Dialog As Form In Application.OpenForms
+            If Dialog.Modal Then
+                For Each Button As Control In Dialog.Controls
+                    If TypeOf Button Is Button AndAlso Button.Text = Answer Then
+                        Dialogs.Add(Dialog.Text)
+                        CType(Button, Button).PerformClick()
+                        Exit Sub
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        DialogTimer.Stop()
+        If Form IsNot Nothing Then Form.Dispose()
+        Environment.CurrentDirectory = OldFolder
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' A small web site on 127.0.0.1 that serves the pages added to it and answers 404 to the rest.
+''' </summary>
+Public Class TestSite
+    Implements IDisposable
+
+    Public ReadOnly Root As String
+    Private ReadOnly Listener As New HttpListener
+    Private ReadOnly Pages As New Dictionary(Of String, KeyValuePair(Of String, Byte()))
+
+    Public Sub New()
+        Dim Probe As New TcpListener(IPAddress.Loopback, 0)
+        Probe.Start()
+        Dim Port As Integer = CType(Probe.LocalEndpoint, IPEndPoint).Port
+        Probe.Stop()
+        Root = "http://127.0.0.1:" & Port & "/"
+        Listener.Prefixes.Add(Root)
+        Listener.Start()
+        Listener.BeginGetContext(AddressOf Serve, Nothing)
+    End Sub
+
+    Public Sub Add(ByVal PagePath As String, ByVal Body As String, Optional ByVal ContentType As String = "text/html")
+        SyncLock Pages
+            Pages(PagePath) = New KeyValuePair(Of String, Byte())(ContentType, Encoding.UTF8.GetBytes(Body))
+        End SyncLock
+    End Sub
+
+    Private Sub Serve(ByVal Result As IAsyncResult)
+        Dim Context As HttpListenerContext
+        Try
+            Context = Listener.EndGetContext(Result)
+            Listener.BeginGetContext(AddressOf Serve, Nothing)
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        Dim Page As KeyValuePair(Of String, Byte())
+        Dim Found As Boolean
+        SyncLock Pages
+            Found = Pages.TryGetValue(Context.Request.Url.AbsolutePath, Page)
+        End SyncLock
+        If Found Then
+            Context.Response.ContentType = Page.Key
+            Context.Response.ContentLength64 = Page.Value.Length
+            Context.Response.OutputStream.Write(Page.Value, 0, Page.Value.Length)
+        Else
+            Context.Response.StatusCode = 404
+        End If
+        Context.Response.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Listener.Close()
+    End Sub
+End Class

@@ -1,0 +1,18 @@
+Public Class SitesTests
+    <Fact>
+    Public Sub FirstSiteOfNewDatabaseCanBeEditedInTheBoxes()
+        Using H As New Harness
+            Dim F As Form_Data = H.Start()
+            F.Button_Add.PerformClick()
+            Application.DoEvents()
+            Assert.Equal(0, F.DataGrid_Sites.CurrentRowIndex)
+            Assert.True(F.DataGrid_Sites.GetCellBounds(0, 1).Height > 0)
+            Assert.Equal("http://*", F.TextBox_LinkPatternToFollow.Text)
+            F.TextBox_Address.Select()
+            F.TextBox_Address.Text = "example.test/"
+            F.TextBox_LinkPatternToFind.Select()
+            Application.DoEvents()
+            Assert.Equal("http://example.test/", H.Data.Tables(0).Rows(0)(1))
+        End Using
+    End Sub
+End Class
