@@ -8,8 +8,8 @@ Imports System.Threading
 
 ''' <summary>
 ''' Runs Form_Data as a user would: in a fresh working folder, on the test's own thread, whose
-''' messages it pumps. Message boxes are answered with the button named by Answer, and their
-''' captions are kept in Dialogs.
+''' messages it pumps. Each message box or dialog is handed to OnDialog, which answers it by
+''' default with the button named by Answer; the dialogs' captions are kept in Dialogs.
 ''' </summary>
 Public Class Harness
     Implements IDisposable
@@ -17,6 +17,7 @@ Public Class Harness
     Public ReadOnly Folder As String
     Public Form As Form_Data
     Public Answer As String = "OK"
+    Public OnDialog As Action(Of Form) = AddressOf Press
     Public ReadOnly Dialogs As New List(Of String)
     Private ReadOnly OldFolder As String
     Private WithEvents DialogTimer As New System.Windows.Forms.Timer With {.Interval = 50}
@@ -27,6 +28,22 @@ Public Class Harness
         Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
         DialogTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Creates the working folder's database before the form opens, for a test to fill and save.
+    ''' </summary>
+    Public Function Seed() As XmlDatabase
+        Dim Db As New XmlDatabase(Path.Combine(Folder, "wsdatabase.xml"), Path.Combine(Folder, "wsdatabase.xsd"))
+        Db.CreateDatabaseFiles()
+        Return Db
+    End Function
+
+    Public Sub Save(ByVal Db As XmlDatabase)
+        Dim Saved As Boolean
+        AddHandler Db.Saved, Sub(sender, e) Saved = True
+        Db.SaveThreading()
+        WaitFor(Function() Saved)
     End Sub
 
     ''' <summary>
@@ -55,27 +72,47 @@ Public Class Harness
     End Sub
 
     ''' <summary>
-    ''' Waits until the form is idle again after a background database job.
+    ''' Waits until the form is idle, its grids bound again after a background job.
     ''' </summary>
     Public Sub WaitReady()
         WaitFor(Function() Form.StatusBarPanel_Message.Text = "Ready" AndAlso Form.DataGrid_Sites.DataSource IsNot Nothing)
     End Sub
 
-    Public Sub Click(ByVal Item As MenuItem)
-        Item.PerformClick()
+    ''' <summary>
+    ''' Waits until no download runs any more and the database is up to date.
+    ''' </summary>
+    Public Sub WaitDownloads()
+        WaitFor(Function() Form.StatusBarPanel_Downloads.Text = "0 downloads")
+        WaitReady()
+    End Sub
+
+    ''' <summary>
+    ''' Types into a box and moves on, as a user does, so that its Leave handler runs.
+    ''' </summary>
+    Public Sub Type(ByVal Box As Control, ByVal Text As String)
+        Box.Select()
+        Box.Text = Text
+        Form.TextBox_LinkPatternToFind.Parent.SelectNextControl(Box, True, True, True, True)
         Application.DoEvents()
+    End Sub
+
+    Public Sub Press(ByVal Dialog As Form)
+        Press(Dialog, Answer)
+    End Sub
+
+    Public Sub Press(ByVal Dialog As Form, ByVal ButtonText As String)
+        For Each Button As Control In Dialog.Controls
+            If TypeOf Button Is Button AndAlso Button.Text = ButtonText Then CType(Button, Button).PerformClick()
+        Next
     End Sub
 
     Private Sub DialogTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles DialogTimer.Tick
         For Each Dialog As Form In Application.OpenForms
-            If Dialog.Modal Then
-                For Each Button As Control In Dialog.Controls
-                    If TypeOf Button Is Button AndAlso Button.Text = Answer Then
-                        Dialogs.Add(Dialog.Text)
-                        CType(Button, Button).PerformClick()
-                        Exit Sub
-                    End If
-                Next
+            If Dialog.Modal AndAlso Not Dialogs.Contains(Dialog.Text & Dialog.GetHashCode()) Then
+                Dialogs.Add(Dialog.Text)
+                Dialogs.Add(Dialog.Text & Dialog.GetHashCode())
+                OnDialog(Dialog)
+                Exit Sub
             End If
         Next
     End Sub
@@ -100,6 +137,7 @@ Public Class TestSite
     Public ReadOnly Root As String
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly Pages As New Dictionary(Of String, KeyValuePair(Of String, Byte()))
+    Private ReadOnly Delays As New Dictionary(Of String, Integer)
 
     Public Sub New()
         Dim Probe As New TcpListener(IPAddress.Loopback, 0)
@@ -112,9 +150,13 @@ Public Class TestSite
         Listener.BeginGetContext(AddressOf Serve, Nothing)
     End Sub
 
-    Public Sub Add(ByVal PagePath As String, ByVal Body As String, Optional ByVal ContentType As String = "text/html")
+    ''' <summary>
+    ''' A page added with a delay answers that many milliseconds late.
+    ''' </summary>
+    Public Sub Add(ByVal PagePath As String, ByVal Body As String, Optional ByVal ContentType As String = "text/html", Optional ByVal Delay As Integer = 0)
         SyncLock Pages
             Pages(PagePath) = New KeyValuePair(Of String, Byte())(ContentType, Encoding.UTF8.GetBytes(Body))
+            Delays(PagePath) = Delay
         End SyncLock
     End Sub
 
@@ -128,9 +170,12 @@ Public Class TestSite
         End Try
         Dim Page As KeyValuePair(Of String, Byte())
         Dim Found As Boolean
+        Dim Delay As Integer
         SyncLock Pages
             Found = Pages.TryGetValue(Context.Request.Url.AbsolutePath, Page)
+            Delays.TryGetValue(Context.Request.Url.AbsolutePath, Delay)
         End SyncLock
+        Thread.Sleep(Delay)
         If Found Then
             Context.Response.ContentType = Page.Key
             Context.Response.ContentLength64 = Page.Value.Length

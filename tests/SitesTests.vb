@@ -8,10 +8,7 @@ Public Class SitesTests
             Assert.Equal(0, F.DataGrid_Sites.CurrentRowIndex)
             Assert.True(F.DataGrid_Sites.GetCellBounds(0, 1).Height > 0)
             Assert.Equal("http://*", F.TextBox_LinkPatternToFollow.Text)
-            F.TextBox_Address.Select()
-            F.TextBox_Address.Text = "example.test/"
-            F.TextBox_LinkPatternToFind.Select()
-            Application.DoEvents()
+            H.Type(F.TextBox_Address, "example.test/")
             Assert.Equal("http://example.test/", H.Data.Tables(0).Rows(0)(1))
         End Using
     End Sub

@@ -1,0 +1,115 @@
+Public Class CrawlTests
+    ''' <summary>
+    ''' index links to a, b, broken and x/skip; a links to c, c to d, skip to y. With two levels
+    ''' and x/ left out of the follow pattern, d and y are never reached.
+    ''' </summary>
+    Private Shared Function MakeSite() As TestSite
+        Dim Site As New TestSite
+        Site.Add("/index.html", "<a href=""a.html"">a</a> <a href='b.html'>b</a> <a href=""broken.html"">x</a> <a href=""x/skip.html"">s</a>")
+        Site.Add("/a.html", "<a href=""c.html"">c</a>")
+        Site.Add("/b.html", "<p>b</p>")
+        Site.Add("/c.html", "<a href=""d.html"">d</a>")
+        Site.Add("/x/skip.html", "<a href=""/y.html"">y</a>")
+        Return Site
+    End Function
+
+    Private Shared Sub SeedSite(ByVal H As Harness, ByVal Address As String, ByVal Follow As String, ByVal Find As String, ByVal Levels As Integer)
+        Dim Db As XmlDatabase = H.Seed()
+        Db.AddEmptySite()
+        Dim Row As DataRow = Db.GetDataSet.Tables(0).Rows(0)
+        Row(1) = Address : Row(2) = Follow : Row(3) = Find : Row(4) = Levels
+        H.Save(Db)
+    End Sub
+
+    Private Shared Function Column(ByVal Table As DataTable, ByVal Name As String) As List(Of String)
+        Return Table.Select("", "link ASC").Select(Function(r) Convert.ToString(r(Name))).ToList()
+    End Function
+
+    <Fact>
+    Public Sub RunSearchCrawlsToItsDepthAndStoresLinksAndErrors()
+        Using Site As TestSite = MakeSite(), H As New Harness
+            SeedSite(H, Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
+            Dim F As Form_Data = H.Start()
+            F.MenuItem_Run_Search.PerformClick()
+            Assert.Equal(Site.Root & "index.html", F.ListView_PageDownloads.Items(0).Text)
+            Assert.Equal("2", F.ListView_PageDownloads.Items(0).SubItems(2).Text)
+            H.WaitDownloads()
+            Dim R As String = Site.Root
+            Assert.Equal({R & "a.html", R & "b.html", R & "broken.html", R & "c.html", R & "x/skip.html"}, Column(H.Data.Tables(1), "link"))
+            Dim Errors As DataTable = H.Data.Tables(2)
+            Assert.Equal({R & "broken.html"}, Column(Errors, "link"))
+            Assert.Equal(R & "index.html", Errors.Rows(0)("page"))
+            Assert.Equal(1, Errors.Rows(0)("levelstoseek"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RunSearchFromSiteErrorCrawlsFromTheFailedPage()
+        Using Site As TestSite = MakeSite(), H As New Harness
+            SeedSite(H, Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
+            Dim F As Form_Data = H.Start()
+            F.MenuItem_Run_Search.PerformClick()
+            H.WaitDownloads()
+            Site.Add("/broken.html", "<a href=""mended.html"">m</a>")
+            F.TabControl_Data.SelectedIndex = 1
+            F.MenuItem_Run_Search.PerformClick()
+            H.WaitDownloads()
+            Assert.Equal(0, H.Data.Tables(2).Rows.Count)
+            Assert.Contains(Site.Root & "mended.html", Column(H.Data.Tables(1), "link"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegularExpressionPatternsChooseWhatIsFollowedAndFound()
+        Using Site As TestSite = MakeSite(), H As New Harness
+            Dim Settings As New ProgramSettings(IO.Path.Combine(H.Folder, "wssettings.xml"), IO.Path.Combine(H.Folder, "wssettings.xsd"))
+            Settings.Pattern = False
+            Settings.CreateSettingsFiles()
+            SeedSite(H, Site.Root & "index.html", "/a\.html$", "(b|c)\.html$", 2)
+            Dim F As Form_Data = H.Start()
+            F.MenuItem_Run_Search.PerformClick()
+            H.WaitDownloads()
+            Assert.Equal({Site.Root & "b.html", Site.Root & "c.html"}, Column(H.Data.Tables(1), "link"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Starts a crawl of index, whose linked pages answer slowly, and aborts it once index is read.
+    ''' </summary>
+    Private Shared Function AbortedCrawl(ByVal AndUpdate As Boolean) As Object
+        Using Site As TestSite = MakeSite()
+            For Each Page As String In {"/a.html", "/b.html", "/x/skip.html"}
+                Site.Add(Page, "<a href=""late.html"">l</a>", Delay:=1000)
+            Next
+            Dim Result As Object = Nothing
+            Dim Progressed As Boolean
+            Dim Crawl As New PageDownloader(0, 1, Site.Root & "index.html", "http://*", "*", 3, 1, 0, 0, 100, 10, "test", False)
+            AddHandler Crawl.Progress, Sub(sender, e) Progressed = True
+            AddHandler Crawl.Aborted, Sub(sender, e) Result = e
+            AddHandler Crawl.Ready, Sub(sender, e) Result = e
+            Crawl.Start()
+            Dim Deadline As Date = Now.AddSeconds(20)
+            Do Until Progressed OrElse Now > Deadline
+                Threading.Thread.Sleep(10)
+            Loop
+            Crawl.AbortThreadsAndUpdate = AndUpdate
+            Crawl.AbortThreads = True
+            Do Until Result IsNot Nothing OrElse Now > Deadline
+                Threading.Thread.Sleep(10)
+            Loop
+            Return Result
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub AbortEndsTheCrawlWithAborted()
+        Assert.IsType(Of PageDownloaderAbortedEventArgs)(AbortedCrawl(False))
+    End Sub
+
+    <Fact>
+    Public Sub AbortAndUpdateHandsOnWhatWasFound()
+        Dim Ready As PageDownloaderReadyEventArgs = Assert.IsType(Of PageDownloaderReadyEventArgs)(AbortedCrawl(True))
+        Dim Found As List(Of String) = Ready.GetFoundItems.Where(Function(Link) Link IsNot Nothing).ToList()
+        Assert.Contains(Found, Function(Link) Link.EndsWith("/x/skip.html"))
+    End Sub
+End Class
