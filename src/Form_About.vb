@@ -21,7 +21,7 @@ Public Class Form_About
         ' If the mailto link cannot be opened, the error is shown in a message box rather than
         ' thrown.
         Try
-            System.Diagnostics.Process.Start(Convert.ToString(LinkLabel_Contact.Links(0).LinkData))
+            OpenWithDesktop(Convert.ToString(LinkLabel_Contact.Links(0).LinkData))
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Cannot start e-mail client", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -13,7 +13,7 @@ Partial Public Class Form_Data
         If Not Uri.TryCreate(Url, UriKind.Absolute, Target) OrElse (Target.Scheme <> Uri.UriSchemeHttp AndAlso Target.Scheme <> Uri.UriSchemeHttps) Then
             Throw New ArgumentException("Only web addresses can be opened: " & Url)
         End If
-        Process.Start(Target.AbsoluteUri)
+        OpenWithDesktop(Target.AbsoluteUri)
     End Sub
 
     ''' <summary>

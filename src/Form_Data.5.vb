@@ -535,7 +535,7 @@ Partial Public Class Form_Data
 #Region " Search Menu Handler "
 
     Private Sub CheckSiteItemCount()
-        If Me.DataGrid_Sites.CurrentRowIndex = -1 Then
+        If GridRowIndex(Me.DataGrid_Sites) = -1 Then
 
             Me.TextBox_Address.Enabled = False
             Me.TextBox_LinkPatternToFollow.Enabled = False
@@ -568,6 +568,12 @@ Partial Public Class Form_Data
         DataGrid_Links.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(1).TableName)
         DataGrid_Errors.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(2).TableName)
         DataGrid_Search.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(3).TableName)
+
+        ' The grids are read-only. Where a view allows new rows, Mono's DataGrid edits row 0 of an
+        ' empty table when it gets the focus, and that throws.
+        For Each Grid As DataGrid In New DataGrid() {DataGrid_Sites, DataGrid_Links, DataGrid_Errors, DataGrid_Search}
+            CType(CType(BindingContext(Grid.DataSource, Grid.DataMember), CurrencyManager).List, DataView).AllowNew = False
+        Next
 
         Dim strBindingDescription As String
 

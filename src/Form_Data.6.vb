@@ -399,7 +399,7 @@ Partial Public Class Form_Data
         If Not DatabaseEdit Then
             Select Case TabControl_Data.SelectedIndex
                 Case 0
-                    If DataGrid_Sites.CurrentRowIndex > -1 Then
+                    If GridRowIndex(DataGrid_Sites) > -1 Then
                         ' Sites cannot be removed while any download runs.
                         If CurrentDownloads > 0 Then ' also disable actions for current datagrid
                             MenuItem_Remove.Enabled = False
@@ -422,7 +422,7 @@ Partial Public Class Form_Data
                         DisableDatagridActionMenus()
                     End If
                 Case 1
-                    If DataGrid_Errors.CurrentRowIndex > -1 Then
+                    If GridRowIndex(DataGrid_Errors) > -1 Then
                         If CurrentDownloads = 10 Then
                             MenuItem_Run_Search.Enabled = False
                         Else
@@ -441,7 +441,7 @@ Partial Public Class Form_Data
                     MenuItem_Autofit_Columns.Enabled = False
                     DisableDatagridActionMenus()
                 Case 3
-                    If DataGrid_Links.CurrentRowIndex > -1 Then
+                    If GridRowIndex(DataGrid_Links) > -1 Then
                         MenuItem_Run_Search.Enabled = False
                         MenuItem_Launch.Enabled = True
                         MenuItem_Remove.Enabled = True
@@ -453,7 +453,7 @@ Partial Public Class Form_Data
                         DisableDatagridActionMenus()
                     End If
                 Case 4
-                    If DataGrid_Search.CurrentRowIndex > -1 Then
+                    If GridRowIndex(DataGrid_Search) > -1 Then
                         If CurrentDownloads = 10 Then
                             MenuItem_Download_Search_Results.Enabled = False
                         Else
@@ -489,6 +489,15 @@ Partial Public Class Form_Data
         MenuItem_Clear_Errors.Enabled = False
         MenuItem_Download_Search_Results.Enabled = False
     End Sub
+
+    ''' <summary>
+    ''' The grid's current row, or -1 while the grid is unbound or its table is empty. Mono's
+    ''' DataGrid reports row 0 as current in an empty table, where .NET reports -1.
+    ''' </summary>
+    Private Function GridRowIndex(ByVal Grid As DataGrid) As Integer
+        If Grid.DataSource Is Nothing OrElse BindingContext(Grid.DataSource, Grid.DataMember).Count = 0 Then Return -1
+        Return Grid.CurrentRowIndex
+    End Function
 
     Private Sub TextBox_Address_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Address.Leave
         Dim HTTPPattern As New Regex("(http:\/\/)([a-z]|[A-Z]|[0-9]|[/.]|[~])*", RegexOptions.IgnoreCase)

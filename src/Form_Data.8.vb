@@ -84,7 +84,7 @@ Partial Public Class Form_Data
         Try
             ' The path is built from the current working directory, not from the executable's
             ' folder. Any failure to open the file is shown to the user and not rethrown.
-            Process.Start(Environment.CurrentDirectory & "\help.chm")
+            OpenWithDesktop(Environment.CurrentDirectory & "\help.chm")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Cannot open help file", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -93,7 +93,7 @@ Partial Public Class Form_Data
         Try
             ' Resolved against the current working directory, like the help file. Failures are
             ' only reported.
-            Process.Start(Environment.CurrentDirectory & "\COPYING.txt")
+            OpenWithDesktop(Environment.CurrentDirectory & "\COPYING.txt")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Cannot open license file", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

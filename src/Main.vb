@@ -22,4 +22,17 @@ Module Main
         ' Blocks until the main form closes.
         Application.Run(New Form_Data)
     End Sub
+
+    ''' <summary>
+    ''' Hands an address or file to the desktop, which opens it with its program. Under Mono the
+    ''' shell execute of Process.Start gives up before it tries xdg-open, so there the opener is
+    ''' started by name.
+    ''' </summary>
+    Public Sub OpenWithDesktop(ByVal Target As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & Target & """")
+        Else
+            Process.Start(Target)
+        End If
+    End Sub
 End Module

@@ -12,4 +12,18 @@ Public Class SitesTests
             Assert.Equal("http://example.test/", H.Data.Tables(0).Rows(0)(1))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AnEmptyDatabaseOffersNoRowActionsAndItsGridsTakeTheFocus()
+        Using H As New Harness
+            Dim F As Form_Data = H.Start()
+            Assert.False(F.MenuItem_Run_Search.Enabled)
+            Assert.False(F.MenuItem_Remove.Enabled)
+            Assert.False(F.TextBox_Address.Enabled)
+            F.TabControl_Data.SelectedIndex = 3
+            F.DataGrid_Links.Select()
+            Application.DoEvents()
+            Assert.False(F.MenuItem_Launch.Enabled)
+        End Using
+    End Sub
 End Class
