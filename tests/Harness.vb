@@ -102,7 +102,10 @@ Public Class Harness
 
     Public Sub Press(ByVal Dialog As Form, ByVal ButtonText As String)
         For Each Button As Control In Dialog.Controls
-            If TypeOf Button Is Button AndAlso Button.Text = ButtonText Then CType(Button, Button).PerformClick()
+            If TypeOf Button Is Button AndAlso Button.Text = ButtonText Then
+                CType(Button, Button).PerformClick()
+                Exit Sub
+            End If
         Next
     End Sub
 
@@ -111,7 +114,8 @@ Public Class Harness
             If Dialog.Modal AndAlso Not Dialogs.Contains(Dialog.Text & Dialog.GetHashCode()) Then
                 Dialogs.Add(Dialog.Text)
                 Dialogs.Add(Dialog.Text & Dialog.GetHashCode())
-                OnDialog(Dialog)
+                ' Handled after this tick, so that a dialog which the answer opens gets its own.
+                Dialog.BeginInvoke(OnDialog, Dialog)
                 Exit Sub
             End If
         Next
