@@ -89,7 +89,7 @@ Partial Public Class Form_Data
                                     ' at once. The row index is read after the removal and before
                                     ' the rebinding.
                                     Me._XmlDatabase.RemoveItemByLinkID(1, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
-                                    Dim LinksIndex As Integer = Me.DataGrid_Links.CurrentRowIndex
+                                    Dim LinksIndex As Integer = GridRowIndex(Me.DataGrid_Links)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
                                     Me.SetEnabledDisabledMenus()
@@ -129,7 +129,7 @@ Partial Public Class Form_Data
                                 Case 2
                                     ' Same removal and selection restore as for links, on table 2.
                                     Me._XmlDatabase.RemoveItemByLinkID(2, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
-                                    Dim ErrorsIndex As Integer = Me.DataGrid_Errors.CurrentRowIndex
+                                    Dim ErrorsIndex As Integer = GridRowIndex(Me.DataGrid_Errors)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
                                     Me.SetEnabledDisabledMenus()
@@ -143,7 +143,7 @@ Partial Public Class Form_Data
                                 Case 2
                                     ' Search results remove from table 1, the links table.
                                     Me._XmlDatabase.RemoveItemByLinkID(1, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
-                                    Dim SearchIndex As Integer = Me.DataGrid_Search.CurrentRowIndex
+                                    Dim SearchIndex As Integer = GridRowIndex(Me.DataGrid_Search)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
                                     Me.SetEnabledDisabledMenus()
@@ -337,8 +337,9 @@ Partial Public Class Form_Data
 
         ' Restores the selection near the removed site. Example: removing row 3 of 4 leaves rows 0
         ' to 2, so 3 > 2 and row 2 is selected. Removing row 1 of 5 leaves 4 rows, so row 1, the
-        ' next site, is selected. Row 0 stays at 0, and a negative index leaves the grid as it is.
-        If Me.SiteSelectedIndex >= 0 Then
+        ' next site, is selected. Row 0 stays at 0, and a negative index or an empty grid leaves the
+        ' grid as it is.
+        If Me.SiteSelectedIndex >= 0 AndAlso GridRowIndex(Me.DataGrid_Sites) > -1 Then
             Me.DataGrid_Sites.CurrentRowIndex = 0
             If Me.SiteSelectedIndex > 0 Then
                 If Me.SiteSelectedIndex > Me.DataGrid_Sites.BindingContext.Item(Me.DataGrid_Sites.DataSource, Me.DataGrid_Sites.DataMember).Count - 1 Then
