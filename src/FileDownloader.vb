@@ -117,6 +117,8 @@ Public Class FileDownloader
             If AbortThreads = False Then
                 Try
                     Dim WebPageRequest As New WebPageRequest(LinkArray(m), _Timeout)
+                    ' A link whose address cannot be read must not take the previous link's.
+                    LinkSegment = ""
                     ' Up to _Retries attempts are made. A value of zero or less makes no attempt.
                     Do While Retries < _Retries AndAlso IsDone = False
                         Try
@@ -273,8 +275,8 @@ INITLOOP:
             If ErrorArray(m) = False AndAlso FileArray(m) <> "" AndAlso LocalFileName(m) <> "" Then
                 Try
                     _File = FileArray(m)
-                    FileArray(m) = FileArray(m).Substring(0, FileArray(m).LastIndexOf(_TEMP))
-                    LocalFileName(m) = LocalFileName(m).Substring(0, LocalFileName(m).LastIndexOf(_TEMP))
+                    FileArray(m) = FileArray(m).Substring(0, FileArray(m).LastIndexOf(FileDownloader._TEMP))
+                    LocalFileName(m) = LocalFileName(m).Substring(0, LocalFileName(m).LastIndexOf(FileDownloader._TEMP))
                     ' HTML pages always end in ".html". Other files keep their original extension
                     ' at the end, so "photo.jpg.7.temp" becomes "photo.jpg.7.jpg", while
                     ' "data.7.temp" stays "data.7".
