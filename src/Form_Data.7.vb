@@ -411,10 +411,11 @@ Partial Public Class Form_Data
 
 
     ''' <summary>
-    ''' The flags are cleared, Refresh paints each grid at once, and the Paint handlers size the
-    ''' columns while the flags are false. Setting them back to True afterwards stops every later
-    ''' paint, such as on resize, from measuring again. Moving the reset before the Refresh calls
-    ''' would skip the sizing.
+    ''' The flags are cleared, each grid's Paint handler is called at once with a Graphics to
+    ''' measure with (Mono's DataGrid raises no Paint event), and the handlers size the columns
+    ''' while the flags are false. Setting them back to True afterwards stops every later paint,
+    ''' such as on resize, from measuring again. Moving the reset before the calls would skip the
+    ''' sizing.
     ''' </summary>
     Private Sub MenuItem_Autofit_Columns_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Autofit_Columns.Click
 
@@ -423,10 +424,12 @@ Partial Public Class Form_Data
         LinksCalculated = False
         SearchCalculated = False
 
-        _DataGrid_Sites.Refresh()
-        _DataGrid_Errors.Refresh()
-        _DataGrid_Links.Refresh()
-        _DataGrid_Search.Refresh()
+        Using Measure As System.Drawing.Graphics = CreateGraphics()
+            DataGrid_Sites_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
+            DataGrid_Errors_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
+            DataGrid_Links_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
+            DataGrid_Search_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
+        End Using
 
         SitesCalculated = True
         ErrorsCalculated = True

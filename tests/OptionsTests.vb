@@ -70,4 +70,23 @@ Public Class OptionsTests
             Assert.True(H.Form.MenuItem_Tools.Enabled)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FirstStartWritesTheDefaultsAndLoadClampsOutOfRangeValues()
+        Using H As New Harness
+            H.Start()
+            Dim Settings As ProgramSettings = SavedSettings(H)
+            Assert.Equal({10, 10, 0, 100, 180}, {Settings.NumberOfThreads, Settings.RetryCount, Settings.MinimumFileSize, Settings.MaximumFileSize, Settings.Timeout})
+            Assert.True(Settings.Pattern)
+            Assert.StartsWith("Mozilla/", Settings.UserAgent)
+            Settings.NumberOfThreads = 50 : Settings.RetryCount = 500 : Settings.Timeout = 900
+            Settings.Save()
+            Settings = SavedSettings(H)
+            Assert.Equal({20, 100, 60}, {Settings.NumberOfThreads, Settings.RetryCount, Settings.Timeout})
+            Settings.NumberOfThreads = 0 : Settings.Timeout = 0
+            Settings.Save()
+            Settings = SavedSettings(H)
+            Assert.Equal({1, 60}, {Settings.NumberOfThreads, Settings.Timeout})
+        End Using
+    End Sub
 End Class
