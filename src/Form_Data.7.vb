@@ -411,9 +411,9 @@ Partial Public Class Form_Data
 
 
     ''' <summary>
-    ''' The flags are cleared, each grid's Paint handler is called at once with a Graphics to
-    ''' measure with (Mono's DataGrid raises no Paint event), and the handlers size the columns
-    ''' while the flags are false. Setting them back to True afterwards stops every later paint,
+    ''' The flags are cleared, the Paint handler of each grid on view is called at once with a
+    ''' Graphics to measure with (Mono's DataGrid raises no Paint event), and the handlers size the
+    ''' columns while the flags are false. Setting them back to True afterwards stops every later paint,
     ''' such as on resize, from measuring again. Moving the reset before the calls would skip the
     ''' sizing.
     ''' </summary>
@@ -425,10 +425,11 @@ Partial Public Class Form_Data
         SearchCalculated = False
 
         Using Measure As System.Drawing.Graphics = CreateGraphics()
-            DataGrid_Sites_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
-            DataGrid_Errors_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
-            DataGrid_Links_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
-            DataGrid_Search_Paint(Me, New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty))
+            Dim Args As New PaintEventArgs(Measure, System.Drawing.Rectangle.Empty)
+            If _DataGrid_Sites.Visible Then DataGrid_Sites_Paint(Me, Args)
+            If _DataGrid_Errors.Visible Then DataGrid_Errors_Paint(Me, Args)
+            If _DataGrid_Links.Visible Then DataGrid_Links_Paint(Me, Args)
+            If _DataGrid_Search.Visible Then DataGrid_Search_Paint(Me, Args)
         End Using
 
         SitesCalculated = True

@@ -12,7 +12,9 @@ Public Class MessageFilter
     Public Function PreFilterMessage(ByRef m As Message) As Boolean _
         Implements IMessageFilter.PreFilterMessage
         ' WM_CLOSE ends the process at once; other messages return False and dispatch normally.
-        If m.Msg = WM_CLOSE Then
+        ' Under Mono the close box of every window arrives as such a message, so there it is left
+        ' to the window, whose closing checks then run.
+        If m.Msg = WM_CLOSE AndAlso Environment.OSVersion.Platform <> PlatformID.Unix Then
             End
         End If
     End Function

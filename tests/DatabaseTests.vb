@@ -72,8 +72,12 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Under Mono a window's close box posts WM_CLOSE, which the program's message filter sees
+    ''' first; the window closes only when the filter lets the message through.
+    ''' </summary>
     <Fact>
-    Public Sub ExitAsksToSaveTheChanges()
+    Public Sub ExitAndTheCloseBoxAskToSaveTheChanges()
         Using H As New Harness
             Dim F As Form_Data = H.Start()
             F.Button_Add.PerformClick()
@@ -82,7 +86,7 @@ Public Class DatabaseTests
             Application.DoEvents()
             Assert.False(F.IsDisposed)
             H.Answer = "Yes"
-            F.MenuItem_Exit.PerformClick()
+            If Not F._MessageFilter.PreFilterMessage(Message.Create(F.Handle, &H10, IntPtr.Zero, IntPtr.Zero)) Then F.Close()
             H.WaitFor(Function() F.IsDisposed)
             Assert.Contains("<address>http://</address>", File.ReadAllText(Path.Combine(H.Folder, "wsdatabase.xml")))
         End Using
