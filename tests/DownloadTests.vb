@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class DownloadTests
     <Fact>
-    Public Sub DownloadSavesTheResultsRewritesLinksAndReportsMissingFiles()
+    Public Sub DownloadSavesTheResultsRewritesLinksAndReportsMissingFilesToCopyAndClear()
         Using Site As New TestSite, H As New Harness
             Site.Add("/index.html", "<html><body><a href=""doc.txt"">doc</a> <a href=""missing.txt"">gone</a></body></html>")
             Site.Add("/doc.txt", "some text", "text/plain")
@@ -27,6 +27,12 @@ Public Class DownloadTests
             Dim Page As String = File.ReadAllText(Path.Combine(Host, "index.html.1.html"))
             Assert.Contains("href=""doc.txt.0.txt""", Page)
             Assert.Equal(Site.Root & "missing.txt", F.ListView_FileErrors.Items(0).Text)
+            F.TabControl_Data.SelectedIndex = 2
+            F.ListView_FileErrors.Items(0).Selected = True
+            F.MenuItem_Copy.PerformClick()
+            Assert.Equal(Site.Root & "missing.txt", Clipboard.GetText())
+            F.MenuItem_Clear_File_Errors.PerformClick()
+            Assert.Equal(0, F.ListView_FileErrors.Items.Count)
         End Using
     End Sub
 End Class

@@ -26,4 +26,24 @@ Public Class SitesTests
             Assert.False(F.MenuItem_Launch.Enabled)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PatternBoxesRefillEmptyPatternsAndRefuseABadRegularExpression()
+        Using H As New Harness
+            Dim F As Form_Data = H.Start()
+            F.Button_Add.PerformClick()
+            H.Type(F.TextBox_LinkPatternToFollow, "")
+            H.Type(F.TextBox_LinkPatternToFind, "")
+            Assert.Equal({"http://*", "*"}, {F.TextBox_LinkPatternToFollow.Text, F.TextBox_LinkPatternToFind.Text})
+            H.OnDialog = Sub(Dialog)
+                             If TypeOf Dialog Is Form_Options Then CType(Dialog, Form_Options).Pattern = False : H.Press(Dialog, "OK") Else H.Press(Dialog)
+                         End Sub
+            F.MenuItem_Options.PerformClick()
+            H.Type(F.TextBox_LinkPatternToFind, "")
+            Assert.Equal(".*", F.TextBox_LinkPatternToFind.Text)
+            H.Type(F.TextBox_LinkPatternToFind, "([a-")
+            Assert.Equal(".*", F.TextBox_LinkPatternToFind.Text)
+            Assert.Contains("Error", H.Dialogs)
+        End Using
+    End Sub
 End Class
