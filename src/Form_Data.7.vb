@@ -413,9 +413,9 @@ Partial Public Class Form_Data
     ''' <summary>
     ''' The flags are cleared, the Paint handler of each grid on view is called at once with a
     ''' Graphics to measure with (Mono's DataGrid raises no Paint event), and the handlers size the
-    ''' columns while the flags are false. Setting them back to True afterwards stops every later paint,
-    ''' such as on resize, from measuring again. Moving the reset before the calls would skip the
-    ''' sizing.
+    ''' columns while the flags are false. Setting them back to True afterwards stops every later
+    ''' paint, such as on resize, from measuring again. Moving the reset before the calls would skip
+    ''' the sizing.
     ''' </summary>
     Private Sub MenuItem_Autofit_Columns_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Autofit_Columns.Click
 

@@ -13,14 +13,6 @@ Public Class CrawlTests
         Return Site
     End Function
 
-    Private Shared Sub SeedSite(ByVal H As Harness, ByVal Address As String, ByVal Follow As String, ByVal Find As String, ByVal Levels As Integer)
-        Dim Db As XmlDatabase = H.Seed()
-        Db.AddEmptySite()
-        Dim Row As DataRow = Db.GetDataSet.Tables(0).Rows(0)
-        Row(1) = Address : Row(2) = Follow : Row(3) = Find : Row(4) = Levels
-        H.Save(Db)
-    End Sub
-
     Private Shared Function Column(ByVal Table As DataTable, ByVal Name As String) As List(Of String)
         Return Table.Select("", "link ASC").Select(Function(r) Convert.ToString(r(Name))).ToList()
     End Function
@@ -28,7 +20,7 @@ Public Class CrawlTests
     <Fact>
     Public Sub RunSearchCrawlsToItsDepthAndStoresLinksAndErrors()
         Using Site As TestSite = MakeSite(), H As New Harness
-            SeedSite(H, Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
+            H.SeedSite(Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
             Dim F As Form_Data = H.Start()
             F.MenuItem_Run_Search.PerformClick()
             Assert.Equal(Site.Root & "index.html", F.ListView_PageDownloads.Items(0).Text)
@@ -46,7 +38,7 @@ Public Class CrawlTests
     <Fact>
     Public Sub RunSearchFromSiteErrorCrawlsFromTheFailedPage()
         Using Site As TestSite = MakeSite(), H As New Harness
-            SeedSite(H, Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
+            H.SeedSite(Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
             Dim F As Form_Data = H.Start()
             F.MenuItem_Run_Search.PerformClick()
             H.WaitDownloads()
@@ -65,7 +57,7 @@ Public Class CrawlTests
             Dim Settings As New ProgramSettings(IO.Path.Combine(H.Folder, "wssettings.xml"), IO.Path.Combine(H.Folder, "wssettings.xsd"))
             Settings.Pattern = False
             Settings.CreateSettingsFiles()
-            SeedSite(H, Site.Root & "index.html", "/a\.html$", "(b|c)\.html$", 2)
+            H.SeedSite(Site.Root & "index.html", "/a\.html$", "(b|c)\.html$", 2)
             Dim F As Form_Data = H.Start()
             F.MenuItem_Run_Search.PerformClick()
             H.WaitDownloads()

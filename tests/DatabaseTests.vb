@@ -31,9 +31,7 @@ Public Class DatabaseTests
             Other.AddLink(1, "http://other.test/one", Now, "New")
             Other.AddError(1, "http://other.test/", "http://other.test/bad", "404", Now, "http://*", "*", 1)
             H.Save(Other)
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
-            Db.AddLink(0, "http://own.test/", Now, "New")
+            Dim Db As XmlDatabase = H.Seed("http://own.test/")
             H.Save(Db)
             Dim F As Form_Data = H.Start()
             ' Types the folder into the file name box and opens it, then the file.
@@ -56,11 +54,7 @@ Public Class DatabaseTests
     <Fact>
     Public Sub OptimizeRenumbersTheLinksInLinkOrder()
         Using H As New Harness
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
-            For Each Link As String In {"http://x.test/c", "http://x.test/a", "http://x.test/b"}
-                Db.AddLink(0, Link, Now, "New")
-            Next
+            Dim Db As XmlDatabase = H.Seed("http://x.test/c", "http://x.test/a", "http://x.test/b")
             Db.RemoveItemByLinkID(1, 1)
             H.Save(Db)
             Dim F As Form_Data = H.Start()

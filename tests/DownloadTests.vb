@@ -6,17 +6,9 @@ Public Class DownloadTests
         Using Site As New TestSite, H As New Harness
             Site.Add("/index.html", "<html><body><a href=""doc.txt"">doc</a> <a href=""missing.txt"">gone</a></body></html>")
             Site.Add("/doc.txt", "some text", "text/plain")
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
-            For Each Name As String In {"doc.txt", "index.html", "missing.txt"}
-                Db.AddLink(0, Site.Root & Name, Now, "New")
-            Next
-            H.Save(Db)
+            H.Save(H.Seed(Site.Root & "doc.txt", Site.Root & "index.html", Site.Root & "missing.txt"))
             Dim F As Form_Data = H.Start()
-            F.TabControl_Data.SelectedIndex = 4
-            F.TextBox_Expression.Text = "*"
-            F.Button_Search.PerformClick()
-            H.WaitReady()
+            H.Search("*")
             Assert.True(F.MenuItem_Download_Search_Results.Enabled)
             F.MenuItem_Download_Search_Results.PerformClick()
             Assert.Equal("Active", F.ListView_FileDownloads.Items(0).SubItems(4).Text)

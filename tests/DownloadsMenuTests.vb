@@ -11,11 +11,7 @@ Public Class DownloadsMenuTests
     End Function
 
     Private Shared Function StartCrawl(ByVal H As Harness, ByVal Site As TestSite) As Form_Data
-        Dim Db As XmlDatabase = H.Seed()
-        Db.AddEmptySite()
-        Dim Row As DataRow = Db.GetDataSet.Tables(0).Rows(0)
-        Row(1) = Site.Root & "index.html" : Row(4) = 3
-        H.Save(Db)
+        H.SeedSite(Site.Root & "index.html", "http://*", "*", 3)
         Dim F As Form_Data = H.Start()
         F.MenuItem_Run_Search.PerformClick()
         F.TabControl_Data.SelectedIndex = 5
@@ -70,18 +66,12 @@ Public Class DownloadsMenuTests
     <Fact>
     Public Sub FileDownloadsPauseResumeAndAbort()
         Using Site As New TestSite, H As New Harness
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
             For Each Name As String In {"a.txt", "b.txt", "c.txt"}
                 Site.Add("/" & Name, Name, "text/plain", 500)
-                Db.AddLink(0, Site.Root & Name, Now, "New")
             Next
-            H.Save(Db)
+            H.Save(H.Seed(Site.Root & "a.txt", Site.Root & "b.txt", Site.Root & "c.txt"))
             Dim F As Form_Data = H.Start()
-            F.TabControl_Data.SelectedIndex = 4
-            F.TextBox_Expression.Text = "*"
-            F.Button_Search.PerformClick()
-            H.WaitReady()
+            H.Search("*")
             F.MenuItem_Download_Search_Results.PerformClick()
             F.TabControl_Data.SelectedIndex = 5
             F.ListView_FileDownloads.Items(0).Selected = True

@@ -31,13 +31,28 @@ Public Class Harness
     End Sub
 
     ''' <summary>
-    ''' Creates the working folder's database before the form opens, for a test to fill and save.
+    ''' Creates the working folder's database with site 0 and these links on it before the form
+    ''' opens, for a test to fill further and save.
     ''' </summary>
-    Public Function Seed() As XmlDatabase
+    Public Function Seed(ByVal ParamArray Links() As String) As XmlDatabase
         Dim Db As New XmlDatabase(Path.Combine(Folder, "wsdatabase.xml"), Path.Combine(Folder, "wsdatabase.xsd"))
         Db.CreateDatabaseFiles()
+        Db.AddEmptySite()
+        For Each Link As String In Links
+            Db.AddLink(0, Link, Now, "New")
+        Next
         Return Db
     End Function
+
+    ''' <summary>
+    ''' Saves a database whose site 0 is the given site, to be crawled.
+    ''' </summary>
+    Public Sub SeedSite(ByVal Address As String, ByVal Follow As String, ByVal Find As String, ByVal Levels As Integer)
+        Dim Db As XmlDatabase = Seed()
+        Dim Row As DataRow = Db.GetDataSet.Tables(0).Rows(0)
+        Row(1) = Address : Row(2) = Follow : Row(3) = Find : Row(4) = Levels
+        Save(Db)
+    End Sub
 
     Public Sub Save(ByVal Db As XmlDatabase)
         Dim Saved As Boolean
@@ -55,6 +70,16 @@ Public Class Harness
         WaitReady()
         Return Form
     End Function
+
+    ''' <summary>
+    ''' Searches the links on the Search links tab and waits for the results.
+    ''' </summary>
+    Public Sub Search(ByVal Expression As String)
+        Form.TabControl_Data.SelectedIndex = 4
+        Form.TextBox_Expression.Text = Expression
+        Form.Button_Search.PerformClick()
+        WaitReady()
+    End Sub
 
     Public ReadOnly Property Data As DataSet
         Get

@@ -4,10 +4,7 @@ Public Class HelpTests
     <Fact>
     Public Sub AutofitWidensTheColumnsToTheirText()
         Using H As New Harness
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
-            Db.AddLink(0, "http://example.test/" & New String("x"c, 80) & ".html", Now, "New")
-            H.Save(Db)
+            H.Save(H.Seed("http://example.test/" & New String("x"c, 80) & ".html"))
             Dim F As Form_Data = H.Start()
             F.TabControl_Data.SelectedIndex = 3
             Application.DoEvents()

@@ -4,11 +4,7 @@ Public Class LaunchTests
     <Fact>
     Public Sub LaunchHandsWebAddressesToTheOpenerAndRefusesOtherSchemes()
         Using H As New Harness
-            Dim Db As XmlDatabase = H.Seed()
-            Db.AddEmptySite()
-            Db.AddLink(0, "ftp://example.test/file.zip", Now, "New")
-            Db.AddLink(0, "http://example.test/page.html", Now, "New")
-            H.Save(Db)
+            H.Save(H.Seed("ftp://example.test/file.zip", "http://example.test/page.html"))
             Dim F As Form_Data = H.Start()
             F.TabControl_Data.SelectedIndex = 3
             F.DataGrid_Links.CurrentRowIndex = 1

@@ -13,11 +13,8 @@ Public Class RemoveTests
     <Fact>
     Public Sub RemoveSelectedItemOnEachTabAndClearSiteErrors()
         Using H As New Harness
-            Dim Db As XmlDatabase = H.Seed()
+            Dim Db As XmlDatabase = H.Seed("http://zero.test/a", "http://zero.test/b")
             Db.AddEmptySite()
-            Db.AddEmptySite()
-            Db.AddLink(0, "http://zero.test/a", Now, "New")
-            Db.AddLink(0, "http://zero.test/b", Now, "New")
             Db.AddLink(1, "http://one.test/a", Now, "New")
             Db.AddLink(1, "http://one.test/b", Now, "New")
             For Each Link As String In {"http://one.test/bad", "http://one.test/bad2"}
@@ -33,10 +30,7 @@ Public Class RemoveTests
             F.TabControl_Data.SelectedIndex = 1
             SelectRow(F.DataGrid_Errors, 3, "http://one.test/bad")
             F.MenuItem_Remove.PerformClick()
-            F.TabControl_Data.SelectedIndex = 4
-            F.TextBox_Expression.Text = "*one.test/b"
-            F.Button_Search.PerformClick()
-            H.WaitReady()
+            H.Search("*one.test/b")
             F.MenuItem_Remove.PerformClick()
             Assert.Equal({"http://one.test/a", "http://zero.test/a"}, Column(H.Data.Tables(1), "link"))
             Assert.Equal({"http://one.test/bad2", "http://zero.test/bad"}, Column(H.Data.Tables(2), "link"))
