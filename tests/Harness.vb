@@ -19,6 +19,7 @@ Public Class Harness
     Public Answer As String = "OK"
     Public OnDialog As Action(Of Form) = AddressOf Press
     Public ReadOnly Dialogs As New List(Of String)
+    Private ReadOnly Answered As New List(Of Form)
     Private ReadOnly OldFolder As String
     Private WithEvents DialogTimer As New System.Windows.Forms.Timer With {.Interval = 50}
 
@@ -136,9 +137,9 @@ Public Class Harness
 
     Private Sub DialogTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles DialogTimer.Tick
         For Each Dialog As Form In Application.OpenForms
-            If Dialog.Modal AndAlso Not Dialogs.Contains(Dialog.Text & Dialog.GetHashCode()) Then
+            If Dialog.Modal AndAlso Not Answered.Contains(Dialog) Then
+                Answered.Add(Dialog)
                 Dialogs.Add(Dialog.Text)
-                Dialogs.Add(Dialog.Text & Dialog.GetHashCode())
                 ' Handled after this tick, so that a dialog which the answer opens gets its own.
                 Dialog.BeginInvoke(OnDialog, Dialog)
                 Exit Sub
