@@ -397,6 +397,10 @@ Partial Public Class Form_Data
             CheckSiteItemCount()
         End If
         If Not DatabaseEdit Then
+            ' Mono's DataGrid throws at the next key while a grid left empty holds the focus.
+            For Each Grid As DataGrid In New DataGrid() {DataGrid_Sites, DataGrid_Errors, DataGrid_Links, DataGrid_Search}
+                If Grid.ContainsFocus AndAlso GridRowIndex(Grid) = -1 Then TabControl_Data.Focus()
+            Next
             Select Case TabControl_Data.SelectedIndex
                 Case 0
                     If GridRowIndex(DataGrid_Sites) > -1 Then

@@ -122,6 +122,15 @@ Public Class Harness
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Hands a key press to the window of the control that has the focus, as the keyboard does.
+    ''' </summary>
+    Public Sub PressKey(ByVal Key As Keys)
+        Const WM_KEYDOWN As Integer = &H100
+        Application.DoEvents()
+        Form.ActiveControl.WindowTarget.OnMessage(Message.Create(Form.ActiveControl.Handle, WM_KEYDOWN, New IntPtr(Key), IntPtr.Zero))
+    End Sub
+
     Public Sub Press(ByVal Dialog As Form)
         Press(Dialog, Answer)
     End Sub

@@ -5,7 +5,7 @@ Public Class RemoveTests
 
     Private Shared Sub SelectRow(ByVal Grid As DataGrid, ByVal Column As Integer, ByVal Value As String)
         For Row As Integer = 0 To Grid.BindingContext(Grid.DataSource, Grid.DataMember).Count - 1
-            If Convert.ToString(Grid(Row, Column)) = Value Then Grid.CurrentRowIndex = Row : Exit Sub
+            If Convert.ToString(Grid(Row, Column)) = Value Then Grid.Focus() : Grid.CurrentRowIndex = Row : Exit Sub
         Next
         Throw New ArgumentException(Value)
     End Sub
@@ -31,7 +31,10 @@ Public Class RemoveTests
             SelectRow(F.DataGrid_Errors, 3, "http://one.test/bad")
             F.MenuItem_Remove.PerformClick()
             H.Search("*one.test/b")
+            F.DataGrid_Search.Focus()
             F.MenuItem_Remove.PerformClick()
+            ' A key that reaches a grid left empty while it holds the focus must do nothing.
+            H.PressKey(Keys.ControlKey)
             Assert.Equal({"http://one.test/a", "http://zero.test/a"}, Column(H.Data.Tables(1), "link"))
             Assert.Equal({"http://one.test/bad2", "http://zero.test/bad"}, Column(H.Data.Tables(2), "link"))
 
@@ -49,6 +52,11 @@ Public Class RemoveTests
             H.WaitReady()
             Assert.Empty(Column(H.Data.Tables(1), "link"))
             Assert.False(F.MenuItem_Remove.Enabled)
+            H.PressKey(Keys.ControlKey)
+            F.MenuItem_Save.PerformClick()
+            H.WaitReady()
+            Assert.Empty(H.Dialogs)
+            Assert.DoesNotContain("<sites>", IO.File.ReadAllText(IO.Path.Combine(H.Folder, "wsdatabase.xml")))
         End Using
     End Sub
 End Class
