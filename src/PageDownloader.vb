@@ -333,20 +333,16 @@ Partial Public Class PageDownloader
         Dim TmpTotalUrls As Long
 
         SyncLock (lockErrors)
-            ' The count sent is taken before this error is stored, so it does not include the
-            ' current error.
-            ErrorArgs = New PageDownloaderErrorEventArgs(_DownloaderID, Errors.GetUpperBound(0))
-        End SyncLock
-        RaiseEvent _Error(Me, ErrorArgs)
-
-        SyncLock (lockErrors)
             Errors(Errors.GetUpperBound(0)).ErrorMessage = e.GetErrorMessage
             Errors(Errors.GetUpperBound(0)).CurrentLink = e.GetCurrentLink
             ' Stored as TotalLevels minus CurrentLevel; for example, 3 and 1 give 2.
             Errors(Errors.GetUpperBound(0)).Level = _TotalLevels - CurrentLevel
             Errors(Errors.GetUpperBound(0)).Page = e.GetCurrentPage
             ReDim Preserve Errors(Errors.GetUpperBound(0) + 1)
+            ' The count sent is taken after this error is stored, so it includes the current error.
+            ErrorArgs = New PageDownloaderErrorEventArgs(_DownloaderID, Errors.GetUpperBound(0))
         End SyncLock
+        RaiseEvent _Error(Me, ErrorArgs)
 
         ' Failed pages advance the download counter just like successful ones.
         System.Threading.Interlocked.Increment(DownloadCounter)

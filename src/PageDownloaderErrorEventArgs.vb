@@ -18,8 +18,8 @@ Public Class PageDownloaderErrorEventArgs
     End Property
 
     ''' <summary>
-    ''' Returns the count as passed; PageDownloader sends the error array's upper bound before
-    ''' storing the new error.
+    ''' Returns the count as passed; PageDownloader sends the error array's upper bound after
+    ''' storing the new error, which is the count of errors so far.
     ''' </summary>
     Public ReadOnly Property GetErrorCount() As Integer
         Get

@@ -20,16 +20,23 @@ Public Class CrawlTests
     <Fact>
     Public Sub RunSearchCrawlsToItsDepthAndStoresLinksAndErrors()
         Using Site As TestSite = MakeSite(), H As New Harness
+            ' A second broken link, and b answering late, so that the row stays while the others are read.
+            Site.Add("/index.html", "<a href=""a.html"">a</a> <a href='b.html'>b</a> <a href=""broken.html"">x</a> <a href=""gone.html"">g</a> <a href=""x/skip.html"">s</a>")
+            Site.Add("/b.html", "<p>b</p>", Delay:=1500)
             H.SeedSite(Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
             Dim F As Form_Data = H.Start()
             F.MenuItem_Run_Search.PerformClick()
-            Assert.Equal(Site.Root & "index.html", F.ListView_PageDownloads.Items(0).Text)
-            Assert.Equal("2", F.ListView_PageDownloads.Items(0).SubItems(2).Text)
+            Dim Row As ListViewItem = F.ListView_PageDownloads.Items(0)
+            Assert.Equal(Site.Root & "index.html", Row.Text)
+            Assert.Equal("2", Row.SubItems(2).Text)
+            ' Once a, broken and gone are read on level 2, the row counts both failed pages.
+            H.WaitFor(Function() Row.SubItems(1).Text = "2" AndAlso Row.SubItems(3).Text = "3")
+            Assert.Equal("2", Row.SubItems(6).Text)
             H.WaitDownloads()
             Dim R As String = Site.Root
-            Assert.Equal({R & "a.html", R & "b.html", R & "broken.html", R & "c.html", R & "x/skip.html"}, Column(H.Data.Tables(1), "link"))
+            Assert.Equal({R & "a.html", R & "b.html", R & "broken.html", R & "c.html", R & "gone.html", R & "x/skip.html"}, Column(H.Data.Tables(1), "link"))
             Dim Errors As DataTable = H.Data.Tables(2)
-            Assert.Equal({R & "broken.html"}, Column(Errors, "link"))
+            Assert.Equal({R & "broken.html", R & "gone.html"}, Column(Errors, "link"))
             Assert.Equal(R & "index.html", Errors.Rows(0)("page"))
             Assert.Equal(1, Errors.Rows(0)("levelstoseek"))
         End Using
