@@ -162,7 +162,7 @@ Partial Public Class Form_Data
     ''' abort items are disabled. Aborted only: everything except Abort all is disabled. Aborted and
     ''' paused: only Resume stays enabled.
     ''' </summary>
-    Private Sub ListView_PageDownloads_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView_PageDownloads.MouseDown
+    Private Sub ListView_PageDownloads_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView_PageDownloads.MouseUp
         If e.Button = MouseButtons.Right Then
             SyncLock Lock
                 SyncLock IsReady.GetType
@@ -226,7 +226,7 @@ Partial Public Class Form_Data
     ''' <summary>
     ''' Same menu logic as for page downloads. File downloads have no Abort and update item.
     ''' </summary>
-    Private Sub ListView_FileDownloads_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView_FileDownloads.MouseDown
+    Private Sub ListView_FileDownloads_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView_FileDownloads.MouseUp
         If e.Button = MouseButtons.Right Then
             SyncLock Lock
                 SyncLock IsReady.GetType

@@ -38,6 +38,31 @@ Public Class DownloadsMenuTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Abort all from the right-click menu of a row; once the rows are gone and a new crawl runs, a
+    ''' left click below its row asks nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub AbortAllFromTheMenuThenALeftClickAsksNothing()
+        Using Site As TestSite = SlowSite(), H As New Harness
+            Dim F As Form_Data = StartCrawl(H, Site)
+            F.TabControl_Data.SelectedIndex = 0
+            F.MenuItem_Run_Search.PerformClick()
+            F.TabControl_Data.SelectedIndex = 5
+            Dim Row As Drawing.Rectangle = F.ListView_PageDownloads.Items(1).Bounds
+            H.Answer = "Yes"
+            H.Click(F.ListView_PageDownloads, 40, Row.Y + 5, 3, 60, Row.Y + 15, 1)
+            H.WaitDownloads()
+            F.TabControl_Data.SelectedIndex = 0
+            F.MenuItem_Run_Search.PerformClick()
+            F.TabControl_Data.SelectedIndex = 5
+            H.Click(F.ListView_PageDownloads, 40, Row.Bottom + 60, 1)
+            Assert.Equal({"Abort all site downloads"}, H.Dialogs)
+            Assert.Equal(1, F.ListView_PageDownloads.Items.Count)
+            H.WaitDownloads()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AbortStoresNothing()
         Using Site As TestSite = SlowSite(), H As New Harness

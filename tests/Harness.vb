@@ -131,6 +131,20 @@ Public Class Harness
         Form.ActiveControl.WindowTarget.OnMessage(Message.Create(Form.ActiveControl.Handle, WM_KEYDOWN, New IntPtr(Key), IntPtr.Zero))
     End Sub
 
+    ''' <summary>
+    ''' Clicks with the X server's pointer (xdotool), so that a menu takes the clicks as it takes a
+    ''' user's. Each click is x, y and button, in the control's coordinates, a second apart.
+    ''' </summary>
+    Public Sub Click(ByVal Target As Control, ByVal ParamArray Clicks() As Integer)
+        Dim Script As New StringBuilder
+        For i As Integer = 0 To Clicks.Length - 1 Step 3
+            Dim At As System.Drawing.Point = Target.PointToScreen(New System.Drawing.Point(Clicks(i), Clicks(i + 1)))
+            Script.AppendFormat("mousemove {0} {1} click {2} sleep 1 ", At.X, At.Y, Clicks(i + 2))
+        Next
+        Dim Tool As Process = Process.Start("xdotool", Script.ToString())
+        WaitFor(Function() Tool.HasExited)
+    End Sub
+
     Public Sub Press(ByVal Dialog As Form)
         Press(Dialog, Answer)
     End Sub
