@@ -12,9 +12,20 @@ Public Class Form_Options
 
     End Sub
 
+    ''' <summary>
+    ''' What the box shows, clamped to its range as the box does; text that is no number keeps the
+    ''' box's value. Mono's NumericUpDown takes no typed text as its value when the text that code
+    ''' last set was unchanged, such as 0 set on a box that held 0.
+    ''' </summary>
+    Private Shared Function BoxValue(ByVal Box As NumericUpDown) As Integer
+        Dim Typed As Decimal
+        If Not Decimal.TryParse(Box.Text, Typed) Then Return Convert.ToInt32(Box.Value)
+        Return Convert.ToInt32(Math.Min(Box.Maximum, Math.Max(Box.Minimum, Typed)))
+    End Function
+
     Public Property NumberOfThreads() As Integer
         Get
-            Return Convert.ToInt32(NumericUpDown_Threads.Value)
+            Return BoxValue(NumericUpDown_Threads)
         End Get
         Set(ByVal Value As Integer)
             NumericUpDown_Threads.Value = Value
@@ -23,7 +34,7 @@ Public Class Form_Options
 
     Public Property RetryCount() As Integer
         Get
-            Return Convert.ToInt32(NumericUpDown_Retries.Value)
+            Return BoxValue(NumericUpDown_Retries)
         End Get
         Set(ByVal Value As Integer)
             NumericUpDown_Retries.Value = Value
@@ -35,7 +46,7 @@ Public Class Form_Options
     ''' </summary>
     Public Property MinimumFileSize() As Integer
         Get
-            Return Convert.ToInt32(NumericUpDown_MinimumFileSize.Value)
+            Return BoxValue(NumericUpDown_MinimumFileSize)
         End Get
         Set(ByVal Value As Integer)
             NumericUpDown_MinimumFileSize.Value = Value
@@ -44,7 +55,7 @@ Public Class Form_Options
 
     Public Property MaximumFileSize() As Integer
         Get
-            Return Convert.ToInt32(NumericUpDown_MaximumFileSize.Value)
+            Return BoxValue(NumericUpDown_MaximumFileSize)
         End Get
         Set(ByVal Value As Integer)
             NumericUpDown_MaximumFileSize.Value = Value
@@ -56,7 +67,7 @@ Public Class Form_Options
     ''' </summary>
     Public Property Timeout() As Integer
         Get
-            Return Convert.ToInt32(NumericUpDown_Timeout.Value)
+            Return BoxValue(NumericUpDown_Timeout)
         End Get
         Set(ByVal Value As Integer)
             NumericUpDown_Timeout.Value = Value

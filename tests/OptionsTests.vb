@@ -37,13 +37,19 @@ Public Class OptionsTests
                               Options.UserAgent = "Spider test"
                               Options.Username = "user"
                               Options.Pattern = False
+                              ' Typed into a box that holds 0, and past the top of another box.
+                              Options.NumericUpDown_MinimumFileSize.Select()
+                              Options.NumericUpDown_MinimumFileSize.Text = "5"
+                              Options.NumericUpDown_Timeout.Select()
+                              Options.NumericUpDown_Timeout.Text = "900"
                           End Sub, "OK")
             Assert.Equal(10, Shown)
             Dim Settings As ProgramSettings = SavedSettings(H)
             Assert.Equal(3, Settings.NumberOfThreads)
             Assert.Equal(0, Settings.RetryCount)
+            Assert.Equal(5, Settings.MinimumFileSize)
             Assert.Equal(2048, Settings.MaximumFileSize)
-            Assert.Equal(20, Settings.Timeout)
+            Assert.Equal(600, Settings.Timeout)
             Assert.Equal("Spider test", Settings.UserAgent)
             Assert.Equal("user", Settings.Username)
             Assert.False(Settings.Pattern)
