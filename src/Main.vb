@@ -26,11 +26,11 @@ Module Main
     ''' <summary>
     ''' Hands an address or file to the desktop, which opens it with its program. Under Mono the
     ''' shell execute of Process.Start gives up before it tries xdg-open, so there the opener is
-    ''' started by name.
+    ''' started by name, with a file path's "\" turned to "/" (an escaped address holds none).
     ''' </summary>
     Public Sub OpenWithDesktop(ByVal Target As String)
         If Environment.OSVersion.Platform = PlatformID.Unix Then
-            Process.Start("xdg-open", """" & Target & """")
+            Process.Start("xdg-open", """" & Target.Replace("\", "/") & """")
         Else
             Process.Start(Target)
         End If

@@ -17,6 +17,8 @@ Public Class HelpTests
     <Fact>
     Public Sub HelpAndLicenseGoToTheDesktopAndAboutOpens()
         Using H As New Harness
+            File.WriteAllText(Path.Combine(H.Folder, "help.chm"), "")
+            File.WriteAllText(Path.Combine(H.Folder, "COPYING.txt"), "")
             Dim F As Form_Data = H.Start()
             F.MenuItem_Help.PerformClick()
             F.MenuItem_License.PerformClick()
@@ -24,7 +26,8 @@ Public Class HelpTests
             F.MenuItem_About.PerformClick()
             Dim Log As String = Path.Combine(H.Folder, "xdg-open.log")
             H.WaitFor(Function() File.Exists(Log) AndAlso File.ReadAllLines(Log).Length = 2)
-            Assert.Equal({Environment.CurrentDirectory & "\help.chm", Environment.CurrentDirectory & "\COPYING.txt"}, File.ReadAllLines(Log))
+            Assert.Equal({Path.Combine(H.Folder, "help.chm"), Path.Combine(H.Folder, "COPYING.txt")}, File.ReadAllLines(Log))
+            Assert.All(File.ReadAllLines(Log), Sub(Opened) Assert.True(File.Exists(Opened)))
             Assert.Contains("About Where Spider", H.Dialogs)
         End Using
     End Sub
