@@ -692,10 +692,10 @@ Partial Public Class Form_Data
         '
         Me.Panel_Search.BackColor = System.Drawing.Color.LightSteelBlue
         Me.Panel_Search.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.Panel_Search.Controls.Add(Me.Button_Remove_All)
         Me.Panel_Search.Controls.Add(Me.Label_Search_Method)
         Me.Panel_Search.Controls.Add(Me.RadioButton_Search_Within_Results)
         Me.Panel_Search.Controls.Add(Me.RadioButton_New_Result_Group)
-        Me.Panel_Search.Controls.Add(Me.Button_Remove_All)
         Me.Panel_Search.Controls.Add(Me.Button_Search)
         Me.Panel_Search.Controls.Add(Me.Label_Txt_Search_For)
         Me.Panel_Search.Controls.Add(Me.TextBox_Expression)

@@ -18,7 +18,7 @@ Public Class SearchTests
                 Assert.Equal(2, Results(H).Count)
             Next
             F.TextBox_Expression.Text = "*"
-            F.Button_Remove_All.PerformClick()
+            H.Click(F.Button_Remove_All, F.Button_Remove_All.Width \ 2, F.Button_Remove_All.Height \ 2, 1)
             H.WaitReady()
             Assert.Equal({"http://x.test/a.html", "http://y.test/d.pdf"}, H.Data.Tables(1).Select("", "link ASC").Select(Function(Row) Convert.ToString(Row("link"))))
         End Using
