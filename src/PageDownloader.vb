@@ -192,17 +192,17 @@ Partial Public Class PageDownloader
                     Threading.Thread.Sleep(1)
                 Loop
                 Dim Url, Page As String
-                Dim KnownUrls(), KnownFoundItems() As String
+                Dim HitUrls(), HitFoundItems() As String
                 SyncLock lockUrlArray
                     Url = UrlArray(i)
                     Page = Pages(i)
-                    KnownUrls = UrlArray
+                    HitUrls = HitTableUrlArray
                 End SyncLock
                 SyncLock lockFoundItems
-                    KnownFoundItems = FoundItems
+                    HitFoundItems = HitTableFoundItems
                 End SyncLock
                 ' Links to follow are collected only when another level comes after this one.
-                Dim Downloader As New ThreadingPageDownloader(_DownloaderID, Page, Url, _LinkPatternToFind, _LinkPatternToFollow, _Retries, CurrentLevel < _TotalLevels - 1, _MinimumFileSize, _MaximumFileSize, _Timeout, KnownUrls, KnownFoundItems, _UserAgent, _IsRegex)
+                Dim Downloader As New ThreadingPageDownloader(_DownloaderID, Page, Url, _LinkPatternToFind, _LinkPatternToFollow, _Retries, CurrentLevel < _TotalLevels - 1, _MinimumFileSize, _MaximumFileSize, _Timeout, HitUrls, HitFoundItems, _UserAgent, _IsRegex)
                 AddHandler Downloader.Message, AddressOf ThreadMessageHandler
                 AddHandler Downloader._Error, AddressOf ThreadErrorHandler
                 _ThreadingPageDownloader(x) = Downloader

@@ -20,9 +20,10 @@ Public Class CrawlTests
     <Fact>
     Public Sub RunSearchCrawlsToItsDepthAndStoresLinksAndErrors()
         Using Site As TestSite = MakeSite(), H As New Harness
-            ' A second broken link, and b answering late, so that the row stays while the others are read.
+            ' A second broken link, and b answering late with a's link to c, so that the row stays
+            ' while the others are read and then counts c once as a duplicate.
             Site.Add("/index.html", "<a href=""a.html"">a</a> <a href='b.html'>b</a> <a href=""broken.html"">x</a> <a href=""gone.html"">g</a> <a href=""x/skip.html"">s</a>")
-            Site.Add("/b.html", "<p>b</p>", Delay:=1500)
+            Site.Add("/b.html", "<a href=""c.html"">c</a>", Delay:=1500)
             H.SeedSite(Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
             Dim F As Form_Data = H.Start()
             F.MenuItem_Run_Search.PerformClick()
@@ -33,6 +34,7 @@ Public Class CrawlTests
             H.WaitFor(Function() Row.SubItems(1).Text = "2" AndAlso Row.SubItems(3).Text = "3")
             Assert.Equal("2", Row.SubItems(6).Text)
             H.WaitDownloads()
+            Assert.Equal("1", Row.SubItems(7).Text)
             Dim R As String = Site.Root
             Assert.Equal({R & "a.html", R & "b.html", R & "broken.html", R & "c.html", R & "gone.html", R & "x/skip.html"}, Column(H.Data.Tables(1), "link"))
             Dim Errors As DataTable = H.Data.Tables(2)
