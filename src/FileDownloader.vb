@@ -117,8 +117,9 @@ Public Class FileDownloader
             If AbortThreads = False Then
                 Try
                     Dim WebPageRequest As New WebPageRequest(LinkArray(m), _Timeout)
-                    ' A link whose address cannot be read must not take the previous link's.
-                    LinkSegment = ""
+                    ' A link whose address or length cannot be read must not take the previous
+                    ' link's; an unread length counts as unknown (-1).
+                    LinkSegment = "" : ContentLength = -1
                     ' Up to _Retries attempts are made. A value of zero or less makes no attempt.
                     Do While Retries < _Retries AndAlso IsDone = False
                         Try
@@ -179,7 +180,7 @@ Public Class FileDownloader
                         End If
                         If LinkURL.Segments.GetUpperBound(0) > -1 AndAlso IsUnique = True Then
                             Dir = LinkURL.LocalPath
-                            FileName = LinkURL.Segments(LinkURL.Segments.GetUpperBound(0))
+                            FileName = Uri.UnescapeDataString(LinkURL.Segments(LinkURL.Segments.GetUpperBound(0)))
                             Host = LinkURL.Host : x = Dir.LastIndexOf(FileName)
                             If x > -1 AndAlso FileName.Substring(FileName.Length - 1, 1) <> "/" Then : Dir = Dir.Substring(0, x) : End If
                             Dir = Replace(Dir, "/", "\")
@@ -327,9 +328,9 @@ INITLOOP:
                 Try
                     Try
                         _StrmRdr = New StreamReader(FileArray(m), System.Text.Encoding.GetEncoding(Charset(m)))
-                    Catch ex As System.NotSupportedException
-                        ' Any failure other than NotSupportedException goes to the outer catch,
-                        ' which reports the page and leaves it unrewritten.
+                    Catch ex As System.ArgumentException
+                        ' A missing or unknown charset throws ArgumentException. Any other failure
+                        ' goes to the outer catch, which reports the page and leaves it unrewritten.
                         _StrmRdr = New StreamReader(FileArray(m)) 'Get Default encoding if charset is not found
                     End Try
                     _TextFileInput = _StrmRdr.ReadToEnd() : _StrmRdr.Close()
@@ -421,20 +422,22 @@ INITLOOP:
                         ' An unquoted value ends at the first space or ">", whichever comes first.
                         _SpaceIndex = TextFile.IndexOf(">"c) : _ArrayIndex1 = TextFile.IndexOf(" "c)
                         If _SpaceIndex > -1 OrElse _ArrayIndex1 > -1 Then
-                            If _SpaceIndex < LinkEndIndex AndAlso _ArrayIndex1 < LinkEndIndex Then
-                                If _SpaceIndex > _ArrayIndex1 Then
+                            If _SpaceIndex > -1 Then
+                                If _SpaceIndex > _ArrayIndex1 AndAlso _ArrayIndex1 > -1 Then
                                     Link = TextFile.Substring(0, _ArrayIndex1)
                                     If Link = "/" Then LinkPart1 = "href=" & "/"
                                     GoTo CheckCtrl
                                 Else
-                                    Link = TextFile.Substring(0, _SpaceIndex) : GoTo CheckCtrl
+                                    Link = TextFile.Substring(0, _SpaceIndex)
+                                    If Link = "/" Then LinkPart1 = "href=" & "/"
+                                    GoTo CheckCtrl
                                 End If
                             End If
                         End If
                         Link = ""
                     End If
                 ElseIf LinkEndIndex > Counter4 OrElse LinkEndIndex = Counter4 Then
-                    If TextFile.Length >= TextFile.IndexOf(">"c) + 1 Then
+                    If TextFile.IndexOf(">"c) > -1 Then
                         TextFile = TextFile.Substring(TextFile.IndexOf(">"c) + 1)
                     Else
                         TextFile = ""
@@ -461,7 +464,7 @@ INITLOOP:
                         End If
                     End If
                 ElseIf LinkEndIndex > Counter4 OrElse LinkEndIndex = Counter4 Then
-                    If TextFile.Length >= TextFile.IndexOf(">"c) + 1 Then
+                    If TextFile.IndexOf(">"c) > -1 Then
                         TextFile = TextFile.Substring(TextFile.IndexOf(">"c) + 1)
                     Else
                         TextFile = ""
@@ -497,9 +500,9 @@ CheckCtrl:
                     AbsUri = New System.Uri(OriginUri, Link)
                     ' This is an exact string match against the stored link text, which is kept as
                     ' typed rather than normalised. A link that only differs in form from its
-                    ' stored text is treated as external.
+                    ' stored text is treated as external, as is one whose file was skipped or failed.
                     _ArrayIndex = Array.IndexOf(LinkArray, AbsUri.AbsoluteUri)
-                    If _ArrayIndex > -1 Then
+                    If _ArrayIndex > -1 AndAlso LocalFileName(_ArrayIndex) <> "" AndAlso ErrorArray(_ArrayIndex) = False Then
                         If RedirectedArray(_ArrayIndex) <> "" Then
                             AbsUri = New System.Uri(RedirectedArray(_ArrayIndex))
                         End If
@@ -529,19 +532,19 @@ CheckCtrl:
                         ' The scheme is then removed and one "..\" is added for each folder below
                         ' the download folder. For example, from h\a\index.html.4.html this gives
                         ' ..\..\cdn.host/...
-                        If RelLink.Substring(0, "http://".Length).ToLower = "http://" Then
+                        If RelLink.ToLower Like "http://*" Then
                             RelLink = RelLink.Substring("http://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
                                 RelLink = "..\" & RelLink
                             Next
-                        ElseIf RelLink.Substring(0, "https://".Length).ToLower = "https://" Then
+                        ElseIf RelLink.ToLower Like "https://*" Then
                             RelLink = RelLink.Substring("https://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
                                 RelLink = "..\" & RelLink
                             Next
-                        ElseIf RelLink.Substring(0, "file://".Length).ToLower = "file://" Then
+                        ElseIf RelLink.ToLower Like "file://*" Then
                             RelLink = RelLink.Substring("file://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
@@ -553,6 +556,7 @@ CheckCtrl:
                             _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = Link
                         Else
                             _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = LinkPart1
+                            _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = LinkPart1.Replace("/", RelLink)
                             LinkPart1 = ""
                         End If
                         ReDim Preserve _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0) + 1)
@@ -561,7 +565,13 @@ CheckCtrl:
                         ' A link that was not downloaded is replaced with its absolute URL, so it
                         ' still works from the saved copy.
                         _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = AbsUri.AbsoluteUri
-                        _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = Link
+                        If LinkPart1 = "" Then
+                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = Link
+                        Else
+                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = LinkPart1
+                            _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = LinkPart1.Replace("/", AbsUri.AbsoluteUri)
+                            LinkPart1 = ""
+                        End If
                         ReDim Preserve _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0) + 1)
                         ReDim Preserve _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0) + 1)
                     End If

@@ -37,8 +37,8 @@ Partial Public Class Form_Data
             ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(8).Text = READY
         End SyncLock
 
-        ' boolCheck is not reset before the second block. Once downloads reach zero, the update
-        ' block below also runs, whatever CurrentUpdates holds.
+        ' boolCheck is reset before the second block, so the update block runs only once no
+        ' update is left, whatever the download count.
         Dim boolCheck As Boolean
 
         ' The zero check and the reset run under Lock, so only one handler at a time can tear down
@@ -89,6 +89,7 @@ Partial Public Class Form_Data
 
         End SyncLock
 
+        boolCheck = False
         SyncLock Lock
             SyncLock CurrentUpdates.GetType()
                 If CurrentUpdates = 0 Then
@@ -527,6 +528,7 @@ Partial Public Class Form_Data
                 MessageBox.Show(ex.Message, "Settings could not be saved", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
+        frmOptions.Dispose()
 
     End Sub
 

@@ -504,7 +504,7 @@ Partial Public Class Form_Data
     End Function
 
     Private Sub TextBox_Address_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Address.Leave
-        Dim HTTPPattern As New Regex("(http:\/\/)([a-z]|[A-Z]|[0-9]|[/.]|[~])*", RegexOptions.IgnoreCase)
+        Dim HTTPPattern As New Regex("(https?:\/\/)([a-z]|[A-Z]|[0-9]|[/.]|[~])*", RegexOptions.IgnoreCase)
         ' Text without a scheme gets the HTTP prefix.
         If Not TextBox_Address.Text Like "http://*" AndAlso Not TextBox_Address.Text Like "https://*" Then
             TextBox_Address.Text = HTTP & TextBox_Address.Text

@@ -338,10 +338,9 @@ Partial Public Class Form_Data
             ReleaseDatabindings()
             SetEnabledDisabledMenus()
 
-        End If
+            _XmlDatabase.OptimizaDatabaseIndexesThreading(_ErrorsCount, _LinksCount)
 
-        ' Unlike removal, this call is made even when DatabaseEdit is set.
-        _XmlDatabase.OptimizaDatabaseIndexesThreading(_ErrorsCount, _LinksCount)
+        End If
 
     End Sub
 
@@ -367,10 +366,9 @@ Partial Public Class Form_Data
             ReleaseDatabindings()
             SetEnabledDisabledMenus()
 
-        End If
+            _XmlDatabase.ImportDatabaseThreading(_OpenFileDialog.FileName, _ErrorsCount, _LinksCount)
 
-        ' Unlike removal, this call is made even when DatabaseEdit is set.
-        _XmlDatabase.ImportDatabaseThreading(_OpenFileDialog.FileName, _ErrorsCount, _LinksCount)
+        End If
 
     End Sub
 

@@ -37,8 +37,8 @@ Public Class ThreadingFileDownloader
         _FileIndex = FileIndex
 
         _ServicePoint = ServicePointManager.FindServicePoint(_Uri)
-        ' The request is created once and reused by every GetResponse call in DownloadFile,
-        ' including retries. Repeated GetResponse calls on one request return the same response.
+        ' The request is reused by every GetResponse call of one attempt in DownloadFile; repeated
+        ' GetResponse calls on one request return the same response. Each retry makes a new one.
         _HttpWebRequest = CType(WebRequest.Create(_Uri.AbsoluteUri), HttpWebRequest)
         ' Timeout is in seconds and HttpWebRequest.Timeout is in milliseconds, so 30 becomes
         ' 30000.
@@ -101,22 +101,26 @@ Public Class ThreadingFileDownloader
                 Dim SizeOfDataRead As Integer
                 Dim _WebResponse As WebResponse = _HttpWebRequest.GetResponse
 
-                _ReadStream = _WebResponse.GetResponseStream
-                ' FileMode.Create truncates an existing file, so a retry rewrites the file from
-                ' empty.
-                _FileStream = New System.IO.FileStream(_FileName, IO.FileMode.Create)
-                SizeOfDataRead = _ReadStream.Read(_ReadBuffer, 0, _ReadBuffer.Length)
-
-                ' Read returns 0 only at end of stream. Each pass writes only the bytes actually
-                ' read.
-                Do While (SizeOfDataRead > 0)
-                    _FileStream.Write(_ReadBuffer, 0, SizeOfDataRead)
+                Try
+                    _ReadStream = _WebResponse.GetResponseStream
+                    ' FileMode.Create truncates an existing file, so a retry rewrites the file from
+                    ' empty.
+                    _FileStream = New System.IO.FileStream(_FileName, IO.FileMode.Create)
                     SizeOfDataRead = _ReadStream.Read(_ReadBuffer, 0, _ReadBuffer.Length)
-                Loop
-                _FileStream.Flush()
-                _FileStream.Close()
-                _ReadStream.Close()
-                _WebResponse.Close()
+
+                    ' Read returns 0 only at end of stream. Each pass writes only the bytes actually
+                    ' read.
+                    Do While (SizeOfDataRead > 0)
+                        _FileStream.Write(_ReadBuffer, 0, SizeOfDataRead)
+                        SizeOfDataRead = _ReadStream.Read(_ReadBuffer, 0, _ReadBuffer.Length)
+                    Loop
+                    _FileStream.Flush()
+                Finally
+                    ' Closed after a failure too, so that a retry can open the file again.
+                    If Not _FileStream Is Nothing Then _FileStream.Close()
+                    If Not _ReadStream Is Nothing Then _ReadStream.Close()
+                    _WebResponse.Close()
+                End Try
                 ' Releasing the request leaves this instance single-use.
                 _HttpWebRequest = Nothing
                 _ServicePoint = Nothing
@@ -134,6 +138,11 @@ Public Class ThreadingFileDownloader
                 RaiseEvent _Error(Me, myThreadingFileDownloaderErrorEventArgs)
             Else
                 RetryCount += 1
+                ' A failed request keeps its error, so the retry sends a new one with its settings.
+                Dim _FailedRequest As HttpWebRequest = _HttpWebRequest
+                _HttpWebRequest = CType(WebRequest.Create(_Uri.AbsoluteUri), HttpWebRequest)
+                _HttpWebRequest.Timeout = _FailedRequest.Timeout
+                _HttpWebRequest.UserAgent = _FailedRequest.UserAgent
                 DownloadFile()
             End If
         Catch e As Exception

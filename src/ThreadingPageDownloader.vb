@@ -88,8 +88,8 @@ Public Class ThreadingPageDownloader
         If UriCheck = True Then
             ' HttpWebRequest setup
             _ServicePoint = ServicePointManager.FindServicePoint(_BaseUrl)
-            ' This single request serves every GetResponse call in DownloadPage, including
-            ' retries.
+            ' This request serves every GetResponse call of the first attempt in DownloadPage.
+            ' Each retry makes a new one.
             _HttpWebRequest = CType(WebRequest.Create(_BaseUrl.AbsoluteUri), HttpWebRequest)
             _HttpWebRequest.Timeout = _Timeout * 1000
             _HttpWebRequest.UserAgent = _UserAgent
@@ -139,19 +139,26 @@ Public Class ThreadingPageDownloader
                     If (FileSize >= _MinimumFileSize * 1024 AndAlso FileSize <= _MaximumFileSize * 1024) OrElse FileSize = -1 Then
                         Dim _Response As WebResponse = _HttpWebRequest.GetResponse
                         Dim _ReadStream As Stream = _Response.GetResponseStream
-                        ' The body is always decoded as UTF-8, whatever charset the server
-                        ' declares.
-                        Dim _ReadStreamReader As StreamReader = New StreamReader(_ReadStream, System.Text.Encoding.UTF8)
                         Dim Download As String
-                        Download = _ReadStreamReader.ReadToEnd
-                        _ReadStream.Close()
-                        _Response.Close()
+                        Try
+                            ' The body is always decoded as UTF-8, whatever charset the server
+                            ' declares.
+                            Dim _ReadStreamReader As StreamReader = New StreamReader(_ReadStream, System.Text.Encoding.UTF8)
+                            Download = _ReadStreamReader.ReadToEnd
+                        Finally
+                            _ReadStream.Close()
+                            _Response.Close()
+                        End Try
 
                         If Download <> "" Then
                             FindLinks(Download)
                             Download = ""
                         End If
+                    Else
+                        _HttpWebRequest.GetResponse.Close()
                     End If
+                Else
+                    _HttpWebRequest.GetResponse.Close()
                 End If
             Else
                 ' "OK" is still raised below after an abort, carrying whatever has been collected.
@@ -174,6 +181,10 @@ Public Class ThreadingPageDownloader
                 RaiseEvent _Error(Me, myThreadingPageDownloaderErrorEventArgs)
             Else
                 RetryCount += 1
+                ' A failed request keeps its error, so the retry sends a new one.
+                _HttpWebRequest = CType(WebRequest.Create(_BaseUrl.AbsoluteUri), HttpWebRequest)
+                _HttpWebRequest.Timeout = _Timeout * 1000
+                _HttpWebRequest.UserAgent = _UserAgent
                 DownloadPage(UrlToDownload)
             End If
         Catch e As Exception
@@ -285,8 +296,8 @@ Public Class ThreadingPageDownloader
                             IndexOfSpace = Download.IndexOf(Chr(32)) ' space
 
                             If IndexOfBracket > -1 OrElse IndexOfSpace > -1 Then
-                                If IndexOfBracket < IdxOfGreaterThan AndAlso IndexOfSpace < IdxOfGreaterThan Then
-                                    If IndexOfBracket > IndexOfSpace Then
+                                If IndexOfBracket > -1 Then
+                                    If IndexOfBracket > IndexOfSpace AndAlso IndexOfSpace > -1 Then
                                         RetStr = Download.Substring(0, IndexOfSpace)
                                     Else
                                         RetStr = Download.Substring(0, IndexOfBracket)
@@ -300,7 +311,7 @@ Public Class ThreadingPageDownloader
                         End If
                     ElseIf IdxOfGreaterThan > IdxOfLastStartTag OrElse IdxOfGreaterThan = IdxOfLastStartTag Then
                         ' Drops text through the first ">" so the next pass starts after that tag.
-                        If Download.Length >= Download.IndexOf(">") + 1 Then
+                        If Download.IndexOf(">") > -1 Then
                             Download = Download.Substring(Download.IndexOf(">") + 1)
                         Else
                             Download = ""
@@ -351,7 +362,7 @@ Public Class ThreadingPageDownloader
                             End If
                         End If
                     ElseIf IdxOfGreaterThan > IdxOfLastStartTag OrElse IdxOfGreaterThan = IdxOfLastStartTag Then
-                        If Download.Length >= Download.IndexOf(">") + 1 Then
+                        If Download.IndexOf(">") > -1 Then
                             Download = Download.Substring(Download.IndexOf(">") + 1)
                         Else
                             Download = ""

@@ -20,9 +20,11 @@ Public Class CrawlTests
     <Fact>
     Public Sub RunSearchCrawlsToItsDepthAndStoresLinksAndErrors()
         Using Site As TestSite = MakeSite(), H As New Harness
-            ' A second broken link, and b answering late with a's link to c, so that the row stays
-            ' while the others are read and then counts c once as a duplicate.
-            Site.Add("/index.html", "<a href=""a.html"">a</a> <a href='b.html'>b</a> <a href=""broken.html"">x</a> <a href=""gone.html"">g</a> <a href=""x/skip.html"">s</a>")
+            ' A second broken link, unquoted, text after the last tag that holds a marker, a
+            ' failing at its first request, and b answering late with a's link to c, so that the
+            ' row stays while the others are read and then counts c once as a duplicate.
+            Site.Add("/index.html", "<a href=""a.html"">a</a> <a href='b.html'>b</a> <a href=""broken.html"">x</a> <a href=gone.html>g</a> <a href=""x/skip.html"">s</a> src=")
+            Site.Add("/a.html", "<a href=""c.html"">c</a>", FailedRequest:=1)
             Site.Add("/b.html", "<a href=""c.html"">c</a>", Delay:=1500)
             H.SeedSite(Site.Root & "index.html", Site.Root & "[!x]*", "*", 2)
             Dim F As Form_Data = H.Start()

@@ -191,6 +191,8 @@ Public Class TestSite
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly Pages As New Dictionary(Of String, KeyValuePair(Of String, Byte()))
     Private ReadOnly Delays As New Dictionary(Of String, Integer)
+    Private ReadOnly FailedRequests As New Dictionary(Of String, Integer)
+    Private ReadOnly Requests As New Dictionary(Of String, Integer)
 
     Public Sub New()
         Dim Probe As New TcpListener(IPAddress.Loopback, 0)
@@ -204,12 +206,14 @@ Public Class TestSite
     End Sub
 
     ''' <summary>
-    ''' A page added with a delay answers that many milliseconds late.
+    ''' A page added with a delay answers that many milliseconds late; one added with a failed
+    ''' request answers 500 to that request of its own, counted from 1.
     ''' </summary>
-    Public Sub Add(ByVal PagePath As String, ByVal Body As String, Optional ByVal ContentType As String = "text/html", Optional ByVal Delay As Integer = 0)
+    Public Sub Add(ByVal PagePath As String, ByVal Body As String, Optional ByVal ContentType As String = "text/html", Optional ByVal Delay As Integer = 0, Optional ByVal FailedRequest As Integer = 0)
         SyncLock Pages
             Pages(PagePath) = New KeyValuePair(Of String, Byte())(ContentType, Encoding.UTF8.GetBytes(Body))
             Delays(PagePath) = Delay
+            FailedRequests(PagePath) = FailedRequest
         End SyncLock
     End Sub
 
@@ -223,13 +227,19 @@ Public Class TestSite
         End Try
         Dim Page As KeyValuePair(Of String, Byte())
         Dim Found As Boolean
-        Dim Delay As Integer
+        Dim Delay, Failed, Count As Integer
         SyncLock Pages
             Found = Pages.TryGetValue(Context.Request.Url.AbsolutePath, Page)
             Delays.TryGetValue(Context.Request.Url.AbsolutePath, Delay)
+            FailedRequests.TryGetValue(Context.Request.Url.AbsolutePath, Failed)
+            Requests.TryGetValue(Context.Request.Url.AbsolutePath, Count)
+            Count += 1
+            Requests(Context.Request.Url.AbsolutePath) = Count
         End SyncLock
         Thread.Sleep(Delay)
-        If Found Then
+        If Found AndAlso Count = Failed Then
+            Context.Response.StatusCode = 500
+        ElseIf Found Then
             Context.Response.ContentType = Page.Key
             Context.Response.ContentLength64 = Page.Value.Length
             Context.Response.OutputStream.Write(Page.Value, 0, Page.Value.Length)

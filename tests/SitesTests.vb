@@ -10,6 +10,8 @@ Public Class SitesTests
             Assert.Equal("http://*", F.TextBox_LinkPatternToFollow.Text)
             H.Type(F.TextBox_Address, "example.test/")
             Assert.Equal("http://example.test/", H.Data.Tables(0).Rows(0)(1))
+            H.Type(F.TextBox_Address, "https://example.test/")
+            Assert.Equal("https://example.test/", H.Data.Tables(0).Rows(0)(1))
         End Using
     End Sub
 
