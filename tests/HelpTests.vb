@@ -26,7 +26,8 @@ Public Class HelpTests
             F.MenuItem_About.PerformClick()
             Dim Log As String = Path.Combine(H.Folder, "xdg-open.log")
             H.WaitFor(Function() File.Exists(Log) AndAlso File.ReadAllLines(Log).Length = 2)
-            Assert.Equal({Path.Combine(H.Folder, "help.chm"), Path.Combine(H.Folder, "COPYING.txt")}, File.ReadAllLines(Log))
+            ' The two openers run at once, so either may write its line first.
+            Assert.Equal({Path.Combine(H.Folder, "COPYING.txt"), Path.Combine(H.Folder, "help.chm")}, File.ReadAllLines(Log).OrderBy(Function(Opened) Opened, StringComparer.Ordinal))
             Assert.All(File.ReadAllLines(Log), Sub(Opened) Assert.True(File.Exists(Opened)))
             Assert.Contains("About Where Spider", H.Dialogs)
         End Using
