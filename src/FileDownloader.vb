@@ -86,16 +86,16 @@ Public Class FileDownloader
         Dim UniqueArray(0) As String, UrlMatchIndexArray(0) As Integer 'Matching indexes for unique files returned to send progress(downloadercontainer progressbar) and error messages(downloadercontainer listview)
         Dim IsDone As Boolean, IsUnique As Boolean, LinkSegment, Dir, FileName, Host, Segment As String, LinkURL As System.Uri, ContentLength As Long, x As Integer, Retries As Integer = 0, y As Integer, _ThreadArray() As Threading.Thread, _Uri As System.Uri
         'Seperate links to check if they still exist
-        For TempCounter = 0 To _Dataset.Tables.Item(0).Rows.Count - 1
+        For RowIndex = 0 To _Dataset.Tables.Item(0).Rows.Count - 1
             Try
                 ' Column 2 of the first table holds the URL. Text that is not an absolute URI
                 ' makes the constructor throw, and that row is skipped silently.
-                _Uri = New System.Uri(Convert.ToString(_Dataset.Tables.Item(0).Rows(TempCounter).Item(2))) 'Check if link is http, https or file link
+                _Uri = New System.Uri(Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(2))) 'Check if link is http, https or file link
                 If _Uri.Scheme = "http" OrElse _Uri.Scheme = "https" OrElse _Uri.Scheme = "file" Then
                     ' LinkArray grows by one slot each time, so after the loop there is one spare
                     ' trailing slot, which is trimmed below. With no valid links the array ends up
                     ' empty and nothing is fetched.
-                    LinkArray(LinkArray.GetUpperBound(0)) = Convert.ToString(_Dataset.Tables.Item(0).Rows(TempCounter).Item(2))
+                    LinkArray(LinkArray.GetUpperBound(0)) = Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(2))
                     ReDim Preserve LinkArray(LinkArray.GetUpperBound(0) + 1)
                 End If
             Catch ex As Exception
@@ -193,7 +193,7 @@ Public Class FileDownloader
                             LocalFileName(m) = FileName
                             Dir = _DownloadDir & "\" & DOWNLOADER & _DownloaderID.ToString & "\" & Host & Dir
                             If IO.Directory.Exists(Dir) = False Then
-                                Dim DirectoryInfo As System.IO.DirectoryInfo = IO.Directory.CreateDirectory(Dir)
+                                IO.Directory.CreateDirectory(Dir)
                             End If
                             If Dir.EndsWith("\") = False Then
                                 FileArray(m) = Dir & "\" & FileName
@@ -205,27 +205,27 @@ Public Class FileDownloader
 ' Busy-waits for a slot that is either empty or holds a finished thread. Exit For leaves x on that
 ' slot, and x is used below.
 INITLOOP:
-                            Dim IsWaiting As Boolean = False
+                            Dim IsSlotFree As Boolean = False
                             For x = 0 To _ThreadArray.GetUpperBound(0)
                                 If Not _ThreadArray(x) Is Nothing Then
-                                    If _ThreadArray(x).IsAlive = False Then IsWaiting = True : Exit For
+                                    If _ThreadArray(x).IsAlive = False Then IsSlotFree = True : Exit For
                                 Else
-                                    IsWaiting = True
+                                    IsSlotFree = True
                                     Exit For
                                 End If
                             Next
-                            If IsWaiting = False Then Threading.Thread.Sleep(1) 'Sleep until a thread becomes available
-                            If IsWaiting = False Then GoTo INITLOOP
-                            IsWaiting = False
-                            Dim _ThreadingFileDownloader As New ThreadingFileDownloader(_DownloaderID, LinkURL, Dir & "\" & FileName, _Retries, _Timeout, _UserAgent, m)
-                            Dim _Thread As New System.Threading.Thread(AddressOf _ThreadingFileDownloader.DownloadFile)
+                            If IsSlotFree = False Then Threading.Thread.Sleep(1) 'Sleep until a thread becomes available
+                            If IsSlotFree = False Then GoTo INITLOOP
+                            IsSlotFree = False
+                            Dim Worker As New ThreadingFileDownloader(_DownloaderID, LinkURL, Dir & "\" & FileName, _Retries, _Timeout, _UserAgent, m)
+                            Dim _Thread As New System.Threading.Thread(AddressOf Worker.DownloadFile)
                             ' These handlers run on the worker threads, which is why they lock the
                             ' shared arrays. Events raised here and from the coordinator never
                             ' arrive on the UI thread.
-                            AddHandler _ThreadingFileDownloader._Error, AddressOf ErrorEventHandler 'Add ErrorEvent handler
-                            AddHandler _ThreadingFileDownloader.Ready, AddressOf _ReadyEventHandler
+                            AddHandler Worker._Error, AddressOf ErrorEventHandler 'Add ErrorEvent handler
+                            AddHandler Worker.Ready, AddressOf _ReadyEventHandler
                             _ThreadArray(x) = _Thread 'Add thread to array
-                            Me._ThreadingFileDownloader(x) = _ThreadingFileDownloader
+                            Me._ThreadingFileDownloader(x) = Worker
                             _Thread.Priority() = ThreadPriority.Lowest : _Thread.Start()
                         End If
                     Else
@@ -271,13 +271,13 @@ INITLOOP:
     End Sub
 
     Private Sub RenameTempFiles()
-        Dim x, t, y As Integer, _File As String, _Temp, _Temp1 As String, _FileDownloaderErrorEventArgs As FileDownloaderErrorEventArgs
+        Dim x, t, y As Integer, _File As String, _FileStem, _LocalStem As String, _FileDownloaderErrorEventArgs As FileDownloaderErrorEventArgs
         For m = 0 To FileArray.GetUpperBound(0)
             If ErrorArray(m) = False AndAlso FileArray(m) <> "" AndAlso LocalFileName(m) <> "" Then
                 Try
                     _File = FileArray(m)
-                    FileArray(m) = FileArray(m).Substring(0, FileArray(m).LastIndexOf(FileDownloader._TEMP))
-                    LocalFileName(m) = LocalFileName(m).Substring(0, LocalFileName(m).LastIndexOf(FileDownloader._TEMP))
+                    FileArray(m) = FileArray(m).Substring(0, FileArray(m).LastIndexOf(_TEMP))
+                    LocalFileName(m) = LocalFileName(m).Substring(0, LocalFileName(m).LastIndexOf(_TEMP))
                     ' HTML pages always end in ".html". Other files keep their original extension
                     ' at the end, so "photo.jpg.7.temp" becomes "photo.jpg.7.jpg", while
                     ' "data.7.temp" stays "data.7".
@@ -286,14 +286,14 @@ INITLOOP:
                     Else
                         x = FileArray(m).LastIndexOf(".")
                         y = LocalFileName(m).LastIndexOf(".")
-                        If x > -1 Then _Temp = FileArray(m).Substring(0, x)
-                        If y > -1 Then _Temp1 = LocalFileName(m).Substring(0, y)
-                        x = _Temp.LastIndexOf(".")
+                        If x > -1 Then _FileStem = FileArray(m).Substring(0, x)
+                        If y > -1 Then _LocalStem = LocalFileName(m).Substring(0, y)
+                        x = _FileStem.LastIndexOf(".")
                         t = FileArray(m).LastIndexOf("\")
-                        If x > -1 AndAlso t < x Then FileArray(m) = FileArray(m) & _Temp.Substring(x) 'Add extension to filename(if none)
-                        y = _Temp1.LastIndexOf(".")
+                        If x > -1 AndAlso t < x Then FileArray(m) = FileArray(m) & _FileStem.Substring(x) 'Add extension to filename(if none)
+                        y = _LocalStem.LastIndexOf(".")
                         t = LocalFileName(m).LastIndexOf("\")
-                        If y > -1 AndAlso t < y Then LocalFileName(m) = LocalFileName(m) & _Temp1.Substring(y)
+                        If y > -1 AndAlso t < y Then LocalFileName(m) = LocalFileName(m) & _LocalStem.Substring(y)
                     End If
                     Rename(_File, FileArray(m))
                 Catch ex As Exception
@@ -377,7 +377,7 @@ INITLOOP:
     End Function
 
     Private Function FindAndReplaceLinks(ByVal TextFile As String, ByVal FileIndex As Integer) As String
-        Dim newHTML, tempHTML, Link, LinkPart1, RelLink, _FindAndReplaceArray(0), _FindAndReplaceArray1(0), Ref, Ref1, Ref2, AbsLink As String, PathParts() As String, LinkEndIndex, LinkIndexHRef, LinkIndexScr, LinkIndexJavascript, _ScriptStart, _ArrayIndex, _SpaceIndex, _ArrayIndex1, x, Counter4 As Integer, AbsUri, OriginUri As System.Uri
+        Dim newHTML, tempHTML, Link, LinkPart1, RelLink, _FindArray(0), _ReplaceArray(0), Ref, LinkFragment, LocalLink, AbsLink As String, PathParts() As String, LinkEndIndex, LinkIndexHRef, LinkIndexScr, LinkIndexJavascript, _ScriptStart, _ArrayIndex, _SpaceIndex, _FindIndex, x, LastStartTagIndex As Integer, AbsUri, OriginUri As System.Uri
         tempHTML = TextFile
         ' The link indexes start at 0, so the loop always runs at least once. It ends when the
         ' remaining text holds no href=, src= or javascript:openwindow(' at all.
@@ -394,8 +394,8 @@ INITLOOP:
             If LinkIndexHRef > -1 AndAlso (LinkIndexHRef < LinkIndexScr OrElse LinkIndexScr < 0) AndAlso (LinkIndexHRef < LinkIndexJavascript OrElse LinkIndexJavascript < 0) Then
                 ' The attribute counts only when the last "<" before it comes after the last ">",
                 ' which means it sits inside an open tag.
-                Counter4 = TextFile.Substring(0, LinkIndexHRef).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexHRef).LastIndexOf(">"c)
-                If Counter4 <> -1 AndAlso LinkEndIndex < Counter4 Then
+                LastStartTagIndex = TextFile.Substring(0, LinkIndexHRef).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexHRef).LastIndexOf(">"c)
+                If LastStartTagIndex <> -1 AndAlso LinkEndIndex < LastStartTagIndex Then
                     TextFile = TextFile.Substring(LinkIndexHRef) : TextFile = TextFile.Substring("href=".Length) : LinkEndIndex = TextFile.IndexOf(">"c)
                     If TextFile.IndexOf("""") = 0 Then
                         TextFile = TextFile.Substring(1)
@@ -420,15 +420,15 @@ INITLOOP:
                         End If
                     Else
                         ' An unquoted value ends at the first space or ">", whichever comes first.
-                        _SpaceIndex = TextFile.IndexOf(">"c) : _ArrayIndex1 = TextFile.IndexOf(" "c)
-                        If _SpaceIndex > -1 OrElse _ArrayIndex1 > -1 Then
-                            If _SpaceIndex > -1 Then
-                                If _SpaceIndex > _ArrayIndex1 AndAlso _ArrayIndex1 > -1 Then
-                                    Link = TextFile.Substring(0, _ArrayIndex1)
+                        _SpaceIndex = TextFile.IndexOf(" "c)
+                        If LinkEndIndex > -1 OrElse _SpaceIndex > -1 Then
+                            If LinkEndIndex > -1 Then
+                                If LinkEndIndex > _SpaceIndex AndAlso _SpaceIndex > -1 Then
+                                    Link = TextFile.Substring(0, _SpaceIndex)
                                     If Link = "/" Then LinkPart1 = "href=" & "/"
                                     GoTo CheckCtrl
                                 Else
-                                    Link = TextFile.Substring(0, _SpaceIndex)
+                                    Link = TextFile.Substring(0, LinkEndIndex)
                                     If Link = "/" Then LinkPart1 = "href=" & "/"
                                     GoTo CheckCtrl
                                 End If
@@ -436,7 +436,7 @@ INITLOOP:
                         End If
                         Link = ""
                     End If
-                ElseIf LinkEndIndex > Counter4 OrElse LinkEndIndex = Counter4 Then
+                ElseIf LinkEndIndex > LastStartTagIndex OrElse LinkEndIndex = LastStartTagIndex Then
                     If TextFile.IndexOf(">"c) > -1 Then
                         TextFile = TextFile.Substring(TextFile.IndexOf(">"c) + 1)
                     Else
@@ -446,8 +446,8 @@ INITLOOP:
                     TextFile = ""
                 End If
             ElseIf LinkIndexScr > -1 AndAlso (LinkIndexScr < LinkIndexJavascript OrElse LinkIndexJavascript < 0) Then
-                Counter4 = TextFile.Substring(0, LinkIndexScr).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexScr).LastIndexOf(">"c)
-                If Counter4 <> -1 AndAlso LinkEndIndex < Counter4 Then : TextFile = TextFile.Substring(LinkIndexScr) : TextFile = TextFile.Substring("src=".Length) : LinkEndIndex = TextFile.IndexOf(">"c)
+                LastStartTagIndex = TextFile.Substring(0, LinkIndexScr).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexScr).LastIndexOf(">"c)
+                If LastStartTagIndex <> -1 AndAlso LinkEndIndex < LastStartTagIndex Then : TextFile = TextFile.Substring(LinkIndexScr) : TextFile = TextFile.Substring("src=".Length) : LinkEndIndex = TextFile.IndexOf(">"c)
                     If TextFile.IndexOf("""") = 0 Then
                         TextFile = TextFile.Substring(1)
                         If TextFile.IndexOf("""") > -1 AndAlso TextFile.IndexOf("""") < LinkEndIndex Then
@@ -463,7 +463,7 @@ INITLOOP:
                             Link = ""
                         End If
                     End If
-                ElseIf LinkEndIndex > Counter4 OrElse LinkEndIndex = Counter4 Then
+                ElseIf LinkEndIndex > LastStartTagIndex OrElse LinkEndIndex = LastStartTagIndex Then
                     If TextFile.IndexOf(">"c) > -1 Then
                         TextFile = TextFile.Substring(TextFile.IndexOf(">"c) + 1)
                     Else
@@ -473,10 +473,10 @@ INITLOOP:
                     TextFile = ""
                 End If
             ElseIf LinkIndexJavascript > -1 Then
-                Counter4 = TextFile.Substring(0, LinkIndexJavascript).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexJavascript).LastIndexOf(">"c)
-                If Counter4 = -1 OrElse LinkEndIndex < Counter4 Then : TextFile = TextFile.Substring(LinkIndexJavascript) : TextFile = TextFile.Substring("javascript:openwindow('".Length) : LinkEndIndex = TextFile.IndexOf(">"c)
+                LastStartTagIndex = TextFile.Substring(0, LinkIndexJavascript).LastIndexOf("<"c) : LinkEndIndex = TextFile.Substring(0, LinkIndexJavascript).LastIndexOf(">"c)
+                If LastStartTagIndex = -1 OrElse LinkEndIndex < LastStartTagIndex Then : TextFile = TextFile.Substring(LinkIndexJavascript) : TextFile = TextFile.Substring("javascript:openwindow('".Length) : LinkEndIndex = TextFile.IndexOf(">"c)
                     If TextFile.ToLower.IndexOf("'"c) > -1 AndAlso TextFile.ToLower.IndexOf("'"c) < LinkEndIndex Then Link = TextFile.Substring(0, TextFile.ToLower.IndexOf("'"c)) Else Link = ""
-                ElseIf LinkEndIndex > Counter4 Then
+                ElseIf LinkEndIndex > LastStartTagIndex Then
                     If TextFile.Length >= TextFile.IndexOf(">"c) + 1 Then
                         TextFile = TextFile.Substring(TextFile.IndexOf(">"c) + 1)
                     Else
@@ -511,69 +511,69 @@ CheckCtrl:
                         ' the local name is added.
                         If AbsUri.Query <> "" Then AbsLink = AbsLink.Replace(AbsUri.Query, "")
                         If AbsUri.Fragment <> "" Then
-                            Ref1 = AbsUri.Fragment : AbsLink = AbsLink.Replace(AbsUri.Fragment, "")
-                        Else : Ref1 = ""
+                            LinkFragment = AbsUri.Fragment : AbsLink = AbsLink.Replace(AbsUri.Fragment, "")
+                        Else : LinkFragment = ""
                         End If
                         If Ref.Substring(Ref.Length - 1, 1) = "/" Then
-                            Ref2 = AbsLink & LocalFileName(_ArrayIndex)
+                            LocalLink = AbsLink & LocalFileName(_ArrayIndex)
                         Else
-                            Ref2 = AbsLink.Substring(0, AbsUri.AbsoluteUri.LastIndexOf(Ref)) & LocalFileName(_ArrayIndex)
+                            LocalLink = AbsLink.Substring(0, AbsUri.AbsoluteUri.LastIndexOf(Ref)) & LocalFileName(_ArrayIndex)
                         End If
-                        AbsUri = New System.Uri(Ref2)
+                        AbsUri = New System.Uri(LocalLink)
                             RelLink = OriginUri.MakeRelative(AbsUri)
                             ' An empty result means the link targets this same document, so the
                             ' original text is kept.
                             If RelLink = "" Then
                                 RelLink = Link
                             Else
-                                RelLink &= Ref1
+                                RelLink &= LinkFragment
                             End If
                         ' MakeRelative returns an absolute URL when the target is on another host.
                         ' The scheme is then removed and one "..\" is added for each folder below
                         ' the download folder. For example, from h\a\index.html.4.html this gives
                         ' ..\..\cdn.host/...
                         If RelLink.ToLower Like "http://*" Then
-                            RelLink = RelLink.Substring("http://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
+                            RelLink = RelLink.Substring("http://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\" & DOWNLOADER & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
                                 RelLink = "..\" & RelLink
                             Next
                         ElseIf RelLink.ToLower Like "https://*" Then
-                            RelLink = RelLink.Substring("https://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
+                            RelLink = RelLink.Substring("https://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\" & DOWNLOADER & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
                                 RelLink = "..\" & RelLink
                             Next
                         ElseIf RelLink.ToLower Like "file://*" Then
-                            RelLink = RelLink.Substring("file://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\download" & _DownloaderID.ToString & "\", "")
+                            RelLink = RelLink.Substring("file://".Length) : Ref = FileArray(FileIndex).Replace(_DownloadDir & "\" & DOWNLOADER & _DownloaderID.ToString & "\", "")
                             PathParts = Ref.Split("\"c)
                             For x = 0 To PathParts.GetUpperBound(0) - 1
                                 RelLink = "..\" & RelLink
                             Next
                         End If
-                        _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = RelLink
+                        _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = RelLink
                         If LinkPart1 = "" Then
-                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = Link
+                            _FindArray(_FindArray.GetUpperBound(0)) = Link
                         Else
-                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = LinkPart1
-                            _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = LinkPart1.Replace("/", RelLink)
+                            _FindArray(_FindArray.GetUpperBound(0)) = LinkPart1
+                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = LinkPart1.Replace("/", RelLink)
                             LinkPart1 = ""
                         End If
-                        ReDim Preserve _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0) + 1)
-                        ReDim Preserve _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0) + 1)
+                        ReDim Preserve _ReplaceArray(_ReplaceArray.GetUpperBound(0) + 1)
+                        ReDim Preserve _FindArray(_FindArray.GetUpperBound(0) + 1)
                     Else
                         ' A link that was not downloaded is replaced with its absolute URL, so it
                         ' still works from the saved copy.
-                        _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = AbsUri.AbsoluteUri
+                        _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = AbsUri.AbsoluteUri
                         If LinkPart1 = "" Then
-                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = Link
+                            _FindArray(_FindArray.GetUpperBound(0)) = Link
                         Else
-                            _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0)) = LinkPart1
-                            _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0)) = LinkPart1.Replace("/", AbsUri.AbsoluteUri)
+                            _FindArray(_FindArray.GetUpperBound(0)) = LinkPart1
+                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = LinkPart1.Replace("/", AbsUri.AbsoluteUri)
                             LinkPart1 = ""
                         End If
-                        ReDim Preserve _FindAndReplaceArray1(_FindAndReplaceArray1.GetUpperBound(0) + 1)
-                        ReDim Preserve _FindAndReplaceArray(_FindAndReplaceArray.GetUpperBound(0) + 1)
+                        ReDim Preserve _ReplaceArray(_ReplaceArray.GetUpperBound(0) + 1)
+                        ReDim Preserve _FindArray(_FindArray.GetUpperBound(0) + 1)
                     End If
                 End If
             End If
@@ -582,11 +582,11 @@ CheckCtrl:
         ' Second pass: each pair is found by searching only the text left after the previous
         ' replacement, so the pairs must be in document order and every search key must still be
         ' present.
-        For x = 0 To _FindAndReplaceArray1.GetUpperBound(0) - 1
-            _SpaceIndex = TextFile.IndexOf(_FindAndReplaceArray(x))
-            newHTML &= TextFile.Substring(0, _SpaceIndex)
-            TextFile = TextFile.Substring(_SpaceIndex + _FindAndReplaceArray(x).Length)
-            newHTML &= _FindAndReplaceArray1(x)
+        For x = 0 To _ReplaceArray.GetUpperBound(0) - 1
+            _FindIndex = TextFile.IndexOf(_FindArray(x))
+            newHTML &= TextFile.Substring(0, _FindIndex)
+            TextFile = TextFile.Substring(_FindIndex + _FindArray(x).Length)
+            newHTML &= _ReplaceArray(x)
         Next : newHTML &= TextFile
         Return newHTML
     End Function
