@@ -17,7 +17,7 @@ Public Class ProxySettings
         Dim proxy As New WebProxy(proxyURI)
 
         ' Set this application to use that proxy for all web requests
-        GlobalProxySelection.Select = New WebProxy(proxyURI)
+        GlobalProxySelection.Select = proxy
     End Sub
 
     Public Shared Sub SetProxy(ByVal proxyURI As Uri, ByVal userName As [String], ByVal password As [String])
