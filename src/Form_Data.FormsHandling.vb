@@ -338,7 +338,7 @@ Partial Public Class Form_Data
             ReleaseDatabindings()
             SetEnabledDisabledMenus()
 
-            _XmlDatabase.OptimizaDatabaseIndexesThreading(_ErrorsCount, _LinksCount)
+            _XmlDatabase.OptimizeDatabaseIndexesThreading(_ErrorsCount, _LinksCount)
 
         End If
 

@@ -96,8 +96,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent RevertDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -118,8 +118,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent Loaded(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -142,8 +142,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent Saved(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -277,8 +277,8 @@ Public Class XmlDatabase
                 .AcceptChanges()
             End With
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
 
         Save()
@@ -301,8 +301,8 @@ Public Class XmlDatabase
 
             _Dataset.Tables(0).Rows.Add(r)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -327,8 +327,8 @@ Public Class XmlDatabase
         Catch ex As ConstraintException
             'link already exists
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -359,8 +359,8 @@ Public Class XmlDatabase
         Catch ex As ConstraintException
             'link already exists
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -392,8 +392,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent RemoveSiteErrorsDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -438,8 +438,8 @@ Public Class XmlDatabase
                 End Select
             End With
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -475,8 +475,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent RemoveAllDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -496,8 +496,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent SearchDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
 
     End Sub
@@ -538,8 +538,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent SearchDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -557,8 +557,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent Removed(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -569,15 +569,15 @@ Public Class XmlDatabase
                 rs(0).Delete()
             End If
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
     ''' <summary>
     ''' The thread reads both maxima from fields when it runs.
     ''' </summary>
-    Public Sub OptimizaDatabaseIndexesThreading(ByVal ErrorsMaxLinkID As Long, ByVal LinksMaxLinkID As Long)
+    Public Sub OptimizeDatabaseIndexesThreading(ByVal ErrorsMaxLinkID As Long, ByVal LinksMaxLinkID As Long)
         _ErrorsMaxLinkID = ErrorsMaxLinkID
         _LinksMaxLinkID = LinksMaxLinkID
         Dim t As New Threading.Thread(AddressOf StartOptimizeDatabaseIndexes)
@@ -594,8 +594,8 @@ Public Class XmlDatabase
             Dim e As New EventArgs
             RaiseEvent OptimizeDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent _Error(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent _Error(Me, ea)
         End Try
     End Sub
 
@@ -623,8 +623,8 @@ Public Class XmlDatabase
         Dim i As Integer
         Dim max As Long
         Dim dsTemp As New DataSet
-        Dim linkIDs(0) As Long
-        Dim newMaxID(0) As Long
+        Dim oldSiteIDs(0) As Long
+        Dim newSiteIDs(0) As Long
 
         Try
 
@@ -649,9 +649,9 @@ Public Class XmlDatabase
             rs = dsTemp.Tables(0).Select("siteid > -1")
 
             ' With no existing sites, max stays 0 and the first imported site gets 1. Example:
-            ' existing max 7 and file sites 3 and 5 become 8 and 9, with linkIDs holding {3,
-            ' 5} and newMaxID holding {8, 9}. Errors and links look up their old siteid in
-            ' linkIDs and take the new id at the same index. Sites go first so the foreign
+            ' existing max 7 and file sites 3 and 5 become 8 and 9, with oldSiteIDs holding {3,
+            ' 5} and newSiteIDs holding {8, 9}. Errors and links look up their old siteid in
+            ' oldSiteIDs and take the new id at the same index. Sites go first so the foreign
             ' keys on links and errors find them. Every site in the file is added as a new
             ' row, even one whose address already exists.
             If rs.GetUpperBound(0) > -1 Then
@@ -660,11 +660,11 @@ Public Class XmlDatabase
                     r = _Dataset.Tables(0).NewRow
 
                     r.ItemArray = rs(i).ItemArray
-                    ReDim Preserve linkIDs(i)
-                    ReDim Preserve newMaxID(i)
-                    linkIDs(i) = Convert.ToInt64(r.Item(0))
+                    ReDim Preserve oldSiteIDs(i)
+                    ReDim Preserve newSiteIDs(i)
+                    oldSiteIDs(i) = Convert.ToInt64(r.Item(0))
                     max += 1
-                    newMaxID(i) = max
+                    newSiteIDs(i) = max
                     r.Item(0) = max
 
                     _Dataset.Tables(0).Rows.Add(r)
@@ -685,7 +685,7 @@ Public Class XmlDatabase
                         r.ItemArray = rs(i).ItemArray
 
                         'get new corresponding id
-                        r.Item(0) = newMaxID(Array.IndexOf(linkIDs, Convert.ToInt64(r.Item(0))))
+                        r.Item(0) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(0))))
 
                         'get new unique linkid
                         'so that there are no conflicts
@@ -717,7 +717,7 @@ Public Class XmlDatabase
                         r.ItemArray = rs(i).ItemArray
 
                         'get new corresponding id
-                        r.Item(0) = newMaxID(Array.IndexOf(linkIDs, Convert.ToInt64(r.Item(0))))
+                        r.Item(0) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(0))))
 
                         'get new unique linkid
                         'so that there are no conflicts
@@ -744,8 +744,8 @@ Public Class XmlDatabase
             ' stays true through the Optimized flag.
             RaiseEvent DatabaseImportDone(Me, e)
         Catch ex As Exception
-            Dim db As New XmlDatabaseErrorEventArgs(ex.Message)
-            RaiseEvent DatabaseImportError(Me, db)
+            Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
+            RaiseEvent DatabaseImportError(Me, ea)
         End Try
     End Sub
 
