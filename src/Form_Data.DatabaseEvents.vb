@@ -31,22 +31,22 @@ Partial Public Class Form_Data
                         Case 0
                             Select Case Action
                                 Case 0
-                                    ' Sites grid columns: 0 site ID, 1 URL, 2 and 3 parameters, 4
-                                    ' levels.
+                                    ' Sites grid columns: 0 site ID, 1 URL, 2 and 3 link patterns,
+                                    ' 4 levels.
                                     Dim SiteID As Long = Convert.ToInt64(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 0))
                                     Dim SiteURL As String = Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 1))
-                                    Dim SiteParam1 As String = Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 2))
-                                    Dim SiteParam2 As String = Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 3))
+                                    Dim SiteLinkPatternToFollow As String = Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 2))
+                                    Dim SiteLinkPatternToFind As String = Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 3))
                                     Dim SiteLevels As Integer = Convert.ToInt32(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 4))
                                     ' With Pattern False, the download runs only if
                                     ' CheckPatternRegexes returns True. With Pattern True it runs
                                     ' without that check.
                                     If Not Me._ProgramSettings.Pattern Then
                                         If CheckPatternRegexes() Then
-                                            RunSiteDownload(SiteID, SiteURL, SiteParam1, SiteParam2, SiteLevels)
+                                            RunSiteDownload(SiteID, SiteURL, SiteLinkPatternToFollow, SiteLinkPatternToFind, SiteLevels)
                                         End If
                                     Else
-                                        RunSiteDownload(SiteID, SiteURL, SiteParam1, SiteParam2, SiteLevels)
+                                        RunSiteDownload(SiteID, SiteURL, SiteLinkPatternToFollow, SiteLinkPatternToFind, SiteLevels)
                                     End If
                                 Case 1
                                     Try
@@ -80,7 +80,7 @@ Partial Public Class Form_Data
                                         ' unchanged.
                                         SetLaunchedStatus(1, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
                                         ' Same link ID as the line above, but for table 3.
-                                        SetLaunchedStatus(3, Convert.ToInt64(Convert.ToString(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1))))
+                                        SetLaunchedStatus(3, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
@@ -108,17 +108,17 @@ Partial Public Class Form_Data
                                     ' lines, since the current row index then no longer points at
                                     ' this entry.
                                     Dim ErrorSiteID As Long = Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 0))
-                                    Dim ErrorURL As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 2))
-                                    Dim ErrorParam3 As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 3))
-                                    Dim ErrorParam6 As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 6))
-                                    Dim ErrorParam7 As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 7))
+                                    Dim ErrorPage As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 2))
+                                    Dim ErrorLink As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 3))
+                                    Dim ErrorLinkPatternToFollow As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 6))
+                                    Dim ErrorLinkPatternToFind As String = Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 7))
                                     Dim ErrorLevels As Integer = Convert.ToInt32(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 8))
                                     ' The error entry is removed from table 2 before the retry
                                     ' starts, so a retry never leaves the old entry in place.
                                     Me._XmlDatabase.RemoveItemByLinkID(2, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
-                                    ' The argument order differs from the column order: column 3
-                                    ' is passed before the URL from column 2.
-                                    RunSiteDownloadErrors(ErrorSiteID, ErrorParam3, ErrorURL, ErrorParam6, ErrorParam7, ErrorLevels)
+                                    ' The argument order differs from the column order: the failed
+                                    ' link from column 3 is passed before its page from column 2.
+                                    RunSiteDownloadErrors(ErrorSiteID, ErrorLink, ErrorPage, ErrorLinkPatternToFollow, ErrorLinkPatternToFind, ErrorLevels)
                                     Me.SetEnabledDisabledMenus()
                                 Case 1
                                     Try
@@ -155,7 +155,7 @@ Partial Public Class Form_Data
                                     Try
                                         StartUrl(Convert.ToString(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 2)))
                                         SetLaunchedStatus(1, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
-                                        SetLaunchedStatus(3, Convert.ToInt64(Convert.ToString(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1))))
+                                        SetLaunchedStatus(3, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
@@ -209,7 +209,7 @@ Partial Public Class Form_Data
             AddHandler .RemoveAllDone, AddressOf XMLDB_RemoveAllDoneEventHandler
             AddHandler .RemoveSiteErrorsDone, AddressOf XMLDB_RemoveSiteErrorsDoneEventHandler
             AddHandler .OptimizeDone, AddressOf XMLDB_OptimizeDoneEventHandler
-            AddHandler .DatabaseImportDone, AddressOf XMLDB_DatabaseimportDoneEventHandler
+            AddHandler .DatabaseImportDone, AddressOf XMLDB_DatabaseImportDoneEventHandler
             AddHandler .DatabaseImportError, AddressOf XMLDB_DatabaseImportErrorEventHandler
         End With
 
@@ -354,7 +354,7 @@ Partial Public Class Form_Data
     End Sub
 
     Private Sub XMLDB_RemoveSiteErrorsDoneEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
-        Me.BeginInvoke(New XMLDB_RemoveSiteErrorsDoneEvent(AddressOf XMLDB_DoRemoveAllDoneEvent), sender, e)
+        Me.BeginInvoke(New XMLDB_RemoveSiteErrorsDoneEvent(AddressOf XMLDB_DoRemoveSiteErrorsDoneEvent), sender, e)
     End Sub
     '------------------------------------------------------------
     Private Sub XMLDB_DoRemoveSiteErrorsDoneEvent(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -365,7 +365,7 @@ Partial Public Class Form_Data
         End SyncLock
     End Sub
 
-    Private Sub XMLDB_DatabaseimportDoneEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub XMLDB_DatabaseImportDoneEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.BeginInvoke(New XMLDB_DatabaseImportDoneEvent(AddressOf XMLDB_DoDatabaseImportDoneEvent), sender, e)
     End Sub
     '------------------------------------------------------------

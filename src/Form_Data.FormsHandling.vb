@@ -228,7 +228,7 @@ Partial Public Class Form_Data
     Private Sub SetDatagridColumnWidthByDrawSize(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs, ByVal DataGrid As DataGrid, ByVal DataTable As Integer)
         Dim _Max() As Integer = New Integer(0) {}
         Dim _LoopCounter As Integer
-        Dim _ColumnWidth As Integer
+        Dim _ColumnIndex As Integer
         Dim _Width As Integer
 
         Try
@@ -242,10 +242,10 @@ Partial Public Class Form_Data
                     ' Reading Item of a deleted row throws, so deleted rows are left out of the
                     ' width.
                     If _XmlDatabase.GetDataSet().Tables(DataTable).Rows(_LoopCounter).RowState <> Data.DataRowState.Deleted Then
-                        For _ColumnWidth = 0 To _XmlDatabase.GetDataSet().Tables(DataTable).Columns.Count - 1
-                            _Width = System.Convert.ToInt32(e.Graphics.MeasureString(Convert.ToString(_XmlDatabase.GetDataSet().Tables(DataTable).Rows(_LoopCounter).Item(_ColumnWidth)), DataGrid.Font).Width()) + 4
-                            If _Width > _Max(_ColumnWidth) Then _Max(_ColumnWidth) = _Width
-                        Next _ColumnWidth
+                        For _ColumnIndex = 0 To _XmlDatabase.GetDataSet().Tables(DataTable).Columns.Count - 1
+                            _Width = System.Convert.ToInt32(e.Graphics.MeasureString(Convert.ToString(_XmlDatabase.GetDataSet().Tables(DataTable).Rows(_LoopCounter).Item(_ColumnIndex)), DataGrid.Font).Width()) + 4
+                            If _Width > _Max(_ColumnIndex) Then _Max(_ColumnIndex) = _Width
+                        Next _ColumnIndex
                     End If
                 Next _LoopCounter
                 ' _Max has one entry per table column, so this writes one style for each column of
