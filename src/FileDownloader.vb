@@ -90,12 +90,12 @@ Public Class FileDownloader
             Try
                 ' Column 2 of the first table holds the URL. Text that is not an absolute URI
                 ' makes the constructor throw, and that row is skipped silently.
-                _Uri = New System.Uri(Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(2))) 'Check if link is http, https or file link
+                _Uri = New System.Uri(Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(XmlDatabaseTableSearchColumns.Link))) 'Check if link is http, https or file link
                 If _Uri.Scheme = "http" OrElse _Uri.Scheme = "https" OrElse _Uri.Scheme = "file" Then
                     ' LinkArray grows by one slot each time, so after the loop there is one spare
                     ' trailing slot, which is trimmed below. With no valid links the array ends up
                     ' empty and nothing is fetched.
-                    LinkArray(LinkArray.GetUpperBound(0)) = Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(2))
+                    LinkArray(LinkArray.GetUpperBound(0)) = Convert.ToString(_Dataset.Tables.Item(0).Rows(RowIndex).Item(XmlDatabaseTableSearchColumns.Link))
                     ReDim Preserve LinkArray(LinkArray.GetUpperBound(0) + 1)
                 End If
             Catch ex As Exception

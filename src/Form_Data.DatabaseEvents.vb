@@ -17,8 +17,8 @@ Partial Public Class Form_Data
     End Sub
 
     ''' <summary>
-    ''' Action 0 downloads, 1 opens the address, 2 removes and 3 removes a site's errors. The tabs
-    ''' are 0 sites, 1 errors, 3 links and 4 search, and not every action exists on every tab.
+    ''' Takes one of Actions on the grid of the selected tab: sites, errors, links or search. Not
+    ''' every action exists on every tab.
     ''' Nothing happens while DatabaseEdit is True.
     ''' </summary>
     Private Sub DoMenuAction(ByVal Action As Integer)
@@ -28,9 +28,9 @@ Partial Public Class Form_Data
             SyncLock Me
                 If Me.DatabaseEdit = False Then
                     Select Case Me.TabControl_Data.SelectedIndex
-                        Case 0
+                        Case Tabs.Sites
                             Select Case Action
-                                Case 0
+                                Case Actions.Download
                                     ' Sites grid columns: 0 site ID, 1 URL, 2 and 3 link patterns,
                                     ' 4 levels.
                                     Dim SiteID As Long = Convert.ToInt64(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 0))
@@ -48,13 +48,13 @@ Partial Public Class Form_Data
                                     Else
                                         RunSiteDownload(SiteID, SiteURL, SiteLinkPatternToFollow, SiteLinkPatternToFind, SiteLevels)
                                     End If
-                                Case 1
+                                Case Actions.Launch
                                     Try
                                         StartUrl(Convert.ToString(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 1)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
-                                Case 2
+                                Case Actions.Remove
                                     ' Site removal runs in the background. The row index is kept
                                     ' for XMLDB_DoRemovedEvent to restore the selection, and the
                                     ' bindings stay released until that handler runs.
@@ -65,30 +65,30 @@ Partial Public Class Form_Data
                                     Me.SetEnabledDisabledMenus()
                                     ' This call returns before the removal is done; the screen is
                                     ' updated from the Removed event.
-                                    Me._XmlDatabase.RemoveSiteThreading(0, RemoveSiteID)
-                                Case 3
+                                    Me._XmlDatabase.RemoveSiteThreading(XmlDatabaseTables.Sites, RemoveSiteID)
+                                Case Actions.RemoveErrors
                                     Dim ErrorsSiteID As Long = Convert.ToInt64(Me.DataGrid_Sites(Me.DataGrid_Sites.CurrentRowIndex, 0))
                                     RemoveSiteErrors(ErrorsSiteID)
                             End Select
-                        Case 3
+                        Case Tabs.Links
                             Select Case Action
-                                Case 1
+                                Case Actions.Launch
                                     Try
                                         StartUrl(Convert.ToString(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 2)))
                                         ' The launched status is recorded only if StartUrl did not
                                         ' throw, so a rejected address leaves both tables
                                         ' unchanged.
-                                        SetLaunchedStatus(1, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
+                                        SetLaunchedStatus(XmlDatabaseTables.Links, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
                                         ' Same link ID as the line above, but for table 3.
-                                        SetLaunchedStatus(3, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
+                                        SetLaunchedStatus(XmlDatabaseTables.Search, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
-                                Case 2
+                                Case Actions.Remove
                                     ' Removing a link is synchronous, so the grids can be rebound
                                     ' at once. The row index is read after the removal and before
                                     ' the rebinding.
-                                    Me._XmlDatabase.RemoveItemByLinkID(1, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
+                                    Me._XmlDatabase.RemoveItemByLinkID(XmlDatabaseTables.Links, Convert.ToInt64(Me.DataGrid_Links(Me.DataGrid_Links.CurrentRowIndex, 1)))
                                     Dim LinksIndex As Integer = GridRowIndex(Me.DataGrid_Links)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
@@ -101,9 +101,9 @@ Partial Public Class Form_Data
                                         Me.DataGrid_Links.CurrentRowIndex = LinksIndex
                                     End If
                             End Select
-                        Case 1
+                        Case Tabs.Errors
                             Select Case Action
-                                Case 0
+                                Case Actions.Download
                                     ' All columns are read before the row is removed on the next
                                     ' lines, since the current row index then no longer points at
                                     ' this entry.
@@ -115,20 +115,20 @@ Partial Public Class Form_Data
                                     Dim ErrorLevels As Integer = Convert.ToInt32(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 8))
                                     ' The error entry is removed from table 2 before the retry
                                     ' starts, so a retry never leaves the old entry in place.
-                                    Me._XmlDatabase.RemoveItemByLinkID(2, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
+                                    Me._XmlDatabase.RemoveItemByLinkID(XmlDatabaseTables.Errors, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
                                     ' The argument order differs from the column order: the failed
                                     ' link from column 3 is passed before its page from column 2.
                                     RunSiteDownloadErrors(ErrorSiteID, ErrorLink, ErrorPage, ErrorLinkPatternToFollow, ErrorLinkPatternToFind, ErrorLevels)
                                     Me.SetEnabledDisabledMenus()
-                                Case 1
+                                Case Actions.Launch
                                     Try
                                         StartUrl(Convert.ToString(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 2)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
-                                Case 2
+                                Case Actions.Remove
                                     ' Same removal and selection restore as for links, on table 2.
-                                    Me._XmlDatabase.RemoveItemByLinkID(2, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
+                                    Me._XmlDatabase.RemoveItemByLinkID(XmlDatabaseTables.Errors, Convert.ToInt64(Me.DataGrid_Errors(Me.DataGrid_Errors.CurrentRowIndex, 1)))
                                     Dim ErrorsIndex As Integer = GridRowIndex(Me.DataGrid_Errors)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
@@ -138,11 +138,11 @@ Partial Public Class Form_Data
                                         Me.DataGrid_Errors.CurrentRowIndex = ErrorsIndex
                                     End If
                             End Select
-                        Case 4
+                        Case Tabs.Search
                             Select Case Action
-                                Case 2
+                                Case Actions.Remove
                                     ' Search results remove from table 1, the links table.
-                                    Me._XmlDatabase.RemoveItemByLinkID(1, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
+                                    Me._XmlDatabase.RemoveItemByLinkID(XmlDatabaseTables.Links, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
                                     Dim SearchIndex As Integer = GridRowIndex(Me.DataGrid_Search)
                                     Me.ReleaseDatabindings()
                                     Me.SetDatabindings()
@@ -151,11 +151,11 @@ Partial Public Class Form_Data
                                         Me.DataGrid_Search.CurrentRowIndex = 0
                                         Me.DataGrid_Search.CurrentRowIndex = SearchIndex
                                     End If
-                                Case 1
+                                Case Actions.Launch
                                     Try
                                         StartUrl(Convert.ToString(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 2)))
-                                        SetLaunchedStatus(1, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
-                                        SetLaunchedStatus(3, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
+                                        SetLaunchedStatus(XmlDatabaseTables.Links, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
+                                        SetLaunchedStatus(XmlDatabaseTables.Search, Convert.ToInt64(Me.DataGrid_Search(Me.DataGrid_Search.CurrentRowIndex, 1)))
                                     Catch ex As Exception
                                         MessageBox.Show(ex.Message, "Error starting application", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
@@ -179,7 +179,7 @@ Partial Public Class Form_Data
         ' All help, settings and database paths use the current working directory, not the folder
         ' of the program. Started from another directory, the program looks for and creates its
         ' files there.
-        Me.HelpProvider.HelpNamespace = System.Environment.CurrentDirectory & "\help.chm"
+        Me.HelpProvider.HelpNamespace = System.Environment.CurrentDirectory & "\" & HELP_FILE_NAME
 
         Me.Width = 640
         Me.Height = 480

@@ -116,7 +116,7 @@ Partial Public Class Form_Data
     End Sub
 
     Private Sub MenuItem_Remove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Remove.Click
-        DoMenuAction(2)
+        DoMenuAction(Actions.Remove)
     End Sub
 
 #End Region
@@ -248,17 +248,17 @@ Partial Public Class Form_Data
     Private Sub UpdateObjectCountPanel()
         Try
             Select Case TabControl_Data.SelectedIndex
-                Case 0 ' sites
+                Case Tabs.Sites
                     StatusBarPanel_Objects.Text = DataGrid_Sites.BindingContext(DataGrid_Sites.DataSource, DataGrid_Sites.DataMember).Count.ToString & " objects"
-                Case 1 ' errors
+                Case Tabs.Errors
                     StatusBarPanel_Objects.Text = DataGrid_Sites.BindingContext(DataGrid_Errors.DataSource, DataGrid_Errors.DataMember).Count.ToString & " objects"
-                Case 2 ' errored downloads
+                Case Tabs.FileErrors
                     StatusBarPanel_Objects.Text = ListView_FileErrors.Items.Count.ToString & " objects"
-                Case 3 ' links
+                Case Tabs.Links
                     StatusBarPanel_Objects.Text = DataGrid_Links.BindingContext(DataGrid_Links.DataSource, DataGrid_Links.DataMember).Count.ToString & " objects"
-                Case 4 ' search results
+                Case Tabs.Search
                     StatusBarPanel_Objects.Text = DataGrid_Search.BindingContext(DataGrid_Search.DataSource, DataGrid_Search.DataMember).Count.ToString & " objects"
-                Case 5 ' database
+                Case Tabs.Downloads
 
                     StatusBarPanel_Objects.Text = "0 objects"
             End Select
@@ -402,7 +402,7 @@ Partial Public Class Form_Data
                 If Grid.ContainsFocus AndAlso GridRowIndex(Grid) = -1 Then TabControl_Data.Focus()
             Next
             Select Case TabControl_Data.SelectedIndex
-                Case 0
+                Case Tabs.Sites
                     If GridRowIndex(DataGrid_Sites) > -1 Then
                         ' Sites cannot be removed while any download runs.
                         If CurrentDownloads > 0 Then ' also disable actions for current datagrid
@@ -412,7 +412,7 @@ Partial Public Class Form_Data
                         End If
                         ' With exactly ten downloads running, no new run can be started from this
                         ' tab.
-                        If CurrentDownloads = 10 Then
+                        If CurrentDownloads = MAX_DOWNLOADS Then
                             MenuItem_Run_Search.Enabled = False
                         Else
                             MenuItem_Run_Search.Enabled = True
@@ -425,9 +425,9 @@ Partial Public Class Form_Data
                         MenuItem_Autofit_Columns.Enabled = False
                         DisableDatagridActionMenus()
                     End If
-                Case 1
+                Case Tabs.Errors
                     If GridRowIndex(DataGrid_Errors) > -1 Then
-                        If CurrentDownloads = 10 Then
+                        If CurrentDownloads = MAX_DOWNLOADS Then
                             MenuItem_Run_Search.Enabled = False
                         Else
                             MenuItem_Run_Search.Enabled = True
@@ -441,10 +441,10 @@ Partial Public Class Form_Data
                         MenuItem_Autofit_Columns.Enabled = False
                         DisableDatagridActionMenus()
                     End If
-                Case 2
+                Case Tabs.FileErrors
                     MenuItem_Autofit_Columns.Enabled = False
                     DisableDatagridActionMenus()
-                Case 3
+                Case Tabs.Links
                     If GridRowIndex(DataGrid_Links) > -1 Then
                         MenuItem_Run_Search.Enabled = False
                         MenuItem_Launch.Enabled = True
@@ -456,9 +456,9 @@ Partial Public Class Form_Data
                         MenuItem_Autofit_Columns.Enabled = False
                         DisableDatagridActionMenus()
                     End If
-                Case 4
+                Case Tabs.Search
                     If GridRowIndex(DataGrid_Search) > -1 Then
-                        If CurrentDownloads = 10 Then
+                        If CurrentDownloads = MAX_DOWNLOADS Then
                             MenuItem_Download_Search_Results.Enabled = False
                         Else
                             MenuItem_Download_Search_Results.Enabled = True
@@ -473,7 +473,7 @@ Partial Public Class Form_Data
                         MenuItem_Download_Search_Results.Enabled = False
                         DisableDatagridActionMenus()
                     End If
-                Case 5
+                Case Tabs.Downloads
                     MenuItem_Autofit_Columns.Enabled = False
                     DisableDatagridActionMenus()
             End Select

@@ -34,7 +34,7 @@ Partial Public Class Form_Data
         SyncLock ListView_PageDownloads
             ' Column 8 is the status column of a page row. The row index equals the downloader ID,
             ' so rows must be added in ID order.
-            ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(8).Text = READY
+            ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.Status).Text = READY
         End SyncLock
 
         ' boolCheck is reset before the second block, so the update block runs only once no
@@ -146,7 +146,7 @@ Partial Public Class Form_Data
         SyncLock IsReady.GetType()
             ' Unlike the progress handlers, this writes without checking IsReady. The row must
             ' still exist when this runs.
-            ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(8).Text = "Aborted"
+            ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.Status).Text = "Aborted"
         End SyncLock
 
 
@@ -217,22 +217,22 @@ Partial Public Class Form_Data
                     ' A deeper level starts fresh counts, so all four columns are replaced even if
                     ' the new values are lower. For example, level 2 showing URL 40 becomes level
                     ' 3 showing URL 1.
-                    If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(1).Text) < e.CurrentLevel Then
-                        .Items(e.GetDownloaderID).SubItems(1).Text = e.CurrentLevel.ToString
-                        .Items(e.GetDownloaderID).SubItems(3).Text = e.CurrentUrl.ToString
-                        .Items(e.GetDownloaderID).SubItems(4).Text = e.TotalUrls.ToString
-                        .Items(e.GetDownloaderID).SubItems(7).Text = e.HitCount.ToString
+                    If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.CurrentLevel).Text) < e.CurrentLevel Then
+                        .Items(e.GetDownloaderID).SubItems(FieldPage.CurrentLevel).Text = e.CurrentLevel.ToString
+                        .Items(e.GetDownloaderID).SubItems(FieldPage.CurrentPage).Text = e.CurrentUrl.ToString
+                        .Items(e.GetDownloaderID).SubItems(FieldPage.TotalPages).Text = e.TotalUrls.ToString
+                        .Items(e.GetDownloaderID).SubItems(FieldPage.HitCount).Text = e.HitCount.ToString
                     Else
-                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(3).Text) < e.CurrentUrl Then
-                            .Items(e.GetDownloaderID).SubItems(3).Text = e.CurrentUrl.ToString
+                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.CurrentPage).Text) < e.CurrentUrl Then
+                            .Items(e.GetDownloaderID).SubItems(FieldPage.CurrentPage).Text = e.CurrentUrl.ToString
                         End If
 
-                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(4).Text) < e.TotalUrls Then
-                            .Items(e.GetDownloaderID).SubItems(4).Text = e.TotalUrls.ToString
+                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.TotalPages).Text) < e.TotalUrls Then
+                            .Items(e.GetDownloaderID).SubItems(FieldPage.TotalPages).Text = e.TotalUrls.ToString
                         End If
 
-                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(7).Text) < e.HitCount Then
-                            .Items(e.GetDownloaderID).SubItems(7).Text = e.HitCount.ToString
+                        If Convert.ToInt32(ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.HitCount).Text) < e.HitCount Then
+                            .Items(e.GetDownloaderID).SubItems(FieldPage.HitCount).Text = e.HitCount.ToString
                         End If
                     End If
 
@@ -258,7 +258,7 @@ Partial Public Class Form_Data
     Private Sub PD_DoFoundEvent(ByVal sender As Object, ByVal e As PageDownloaderFoundEventArgs)
         SyncLock IsReady.GetType()
             If IsReady = False Then
-                Me.ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(5).Text = e.ItemsFound.ToString
+                Me.ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.Found).Text = e.ItemsFound.ToString
             End If
         End SyncLock
 
@@ -278,7 +278,7 @@ Partial Public Class Form_Data
     Private Sub PD_DoErrorEvent(ByVal sender As Object, ByVal e As PageDownloaderErrorEventArgs)
         SyncLock IsReady.GetType()
             If IsReady = False Then
-                Me.ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(6).Text = e.GetErrorCount.ToString
+                Me.ListView_PageDownloads.Items(e.GetDownloaderID).SubItems(FieldPage.Errors).Text = e.GetErrorCount.ToString
             End If
         End SyncLock
     End Sub
@@ -304,10 +304,10 @@ Partial Public Class Form_Data
         SyncLock IsReady.GetType()
             If IsReady = False Then
                 With Me.ListView_FileDownloads
-                    .Items(e.GetDownloaderID).SubItems(0).Text = e.CurrentLink
-                    .Items(e.GetDownloaderID).SubItems(2).Text = e.TotalFiles.ToString
-                    .Items(e.GetDownloaderID).SubItems(1).Text = e.CurrentFile.ToString
-                    .Items(e.GetDownloaderID).SubItems(3).Text = e.GetErrors.ToString
+                    .Items(e.GetDownloaderID).SubItems(FieldFile.File).Text = e.CurrentLink
+                    .Items(e.GetDownloaderID).SubItems(FieldFile.TotalFiles).Text = e.TotalFiles.ToString
+                    .Items(e.GetDownloaderID).SubItems(FieldFile.CurrentFile).Text = e.CurrentFile.ToString
+                    .Items(e.GetDownloaderID).SubItems(FieldFile.Errors).Text = e.GetErrors.ToString
                 End With
             End If
         End SyncLock
@@ -337,7 +337,7 @@ Partial Public Class Form_Data
         End SyncLock
 
         SyncLock IsReady.GetType()
-            ListView_FileDownloads.Items(e.GetDownloaderID).SubItems(4).Text = "Aborted"
+            ListView_FileDownloads.Items(e.GetDownloaderID).SubItems(FieldFile.Status).Text = "Aborted"
         End SyncLock
 
 
@@ -405,7 +405,7 @@ Partial Public Class Form_Data
         End SyncLock
 
         SyncLock IsReady.GetType
-            ListView_FileDownloads.Items(e.GetDownloaderID).SubItems(4).Text = READY
+            ListView_FileDownloads.Items(e.GetDownloaderID).SubItems(FieldFile.Status).Text = READY
         End SyncLock
 
         SyncLock Lock
@@ -467,7 +467,7 @@ Partial Public Class Form_Data
     Private Sub FD_DoErrorEvent(ByVal sender As Object, ByVal e As FileDownloaderErrorEventArgs)
         SyncLock Me
             ListView_FileErrors.Items.Add(e.GetCurrentLink).SubItems.Add(e.GetErrorMessage)
-            If TabControl_Data.SelectedIndex = 2 Then
+            If TabControl_Data.SelectedIndex = Tabs.FileErrors Then
                 UpdateObjectCountPanel()
             End If
         End SyncLock
@@ -566,10 +566,10 @@ Partial Public Class Form_Data
     ''' calls throw.
     ''' </summary>
     Private Sub SetDatabindings()
-        DataGrid_Sites.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(0).TableName)
-        DataGrid_Links.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(1).TableName)
-        DataGrid_Errors.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(2).TableName)
-        DataGrid_Search.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(3).TableName)
+        DataGrid_Sites.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).TableName)
+        DataGrid_Links.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Links).TableName)
+        DataGrid_Errors.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Errors).TableName)
+        DataGrid_Search.SetDataBinding(_XmlDatabase.GetDataSet, _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Search).TableName)
 
         ' The grids are read-only. Where a view allows new rows, Mono's DataGrid edits row 0 of an
         ' empty table when it gets the focus, and that throws.
@@ -579,41 +579,41 @@ Partial Public Class Form_Data
 
         Dim strBindingDescription As String
 
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(0).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).TableName & _
          "." & _
-         _XmlDatabase.GetDataSet.Tables(0).Columns(1).ColumnName ' Address
+         _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.Address).ColumnName
 
         Me.TextBox_Address.DataBindings.Add(New Binding("Text", _XmlDatabase.GetDataSet, _
                                                        strBindingDescription))
 
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(0).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).TableName & _
          "." & _
-         _XmlDatabase.GetDataSet.Tables(0).Columns(2).ColumnName ' LinkPatternToFollow
+         _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LinkPatternToFollow).ColumnName
 
         Me.TextBox_LinkPatternToFollow.DataBindings.Add(New Binding("Text", _XmlDatabase.GetDataSet, _
                                                 strBindingDescription))
 
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(0).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).TableName & _
          "." & _
-         _XmlDatabase.GetDataSet.Tables(0).Columns(3).ColumnName ' LinkPatternToFind
+         _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LinkPatternToFind).ColumnName
 
         Me.TextBox_LinkPatternToFind.DataBindings.Add(New Binding("Text", _XmlDatabase.GetDataSet, _
                                                 strBindingDescription))
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(0).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).TableName & _
          "." & _
-         _XmlDatabase.GetDataSet.Tables(0).Columns(4).ColumnName ' LevelsToSeek
+         _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LevelsToSeek).ColumnName
 
         ' The level box is bound through its Text property, so the value passes through as text.
         Me.NumericUpDown_LevelsToSeek.DataBindings.Add(New Binding("Text", _XmlDatabase.GetDataSet, _
                                                 strBindingDescription))
 
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(3).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Search).TableName & _
         "." & _
-        _XmlDatabase.GetDataSet.Tables(3).Columns(2).ColumnName
+        _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.Link).ColumnName
 
-        strBindingDescription = _XmlDatabase.GetDataSet.Tables(3).TableName & _
+        strBindingDescription = _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Search).TableName & _
         "." & _
-        _XmlDatabase.GetDataSet.Tables(3).Columns(4).ColumnName
+        _XmlDatabase.GetDataSet.Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.Status).ColumnName
 
         ' Cleared last, so a save started later can release the bindings again.
         DatabaseEdit = False

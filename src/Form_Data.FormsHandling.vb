@@ -23,37 +23,37 @@ Partial Public Class Form_Data
         Dim _Dgs As New DataGridTableStyle
         Dim _NewColStyle As DataGridTextBoxColumn = New DataGridTextBoxColumn
 
-        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(0).TableName
+        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).TableName
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(0).Columns(0).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.SiteID).ColumnName
             .HeaderText = "Site id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(0).Columns(1).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.Address).ColumnName
             .HeaderText = "Address"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(0).Columns(2).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LinkPatternToFollow).ColumnName
             .HeaderText = "Link pattern to follow"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(0).Columns(3).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LinkPatternToFind).ColumnName
             .HeaderText = "Link pattern to find"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(0).Columns(4).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.LevelsToSeek).ColumnName
             .HeaderText = "Levels to seek"
             .Width = 120
         End With
@@ -64,38 +64,38 @@ Partial Public Class Form_Data
         DataGrid_Links.TableStyles.Clear()
         _Dgs = New DataGridTableStyle
 
-        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(1).TableName
+        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).TableName
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(1).Columns(0).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.SiteID).ColumnName
             .HeaderText = "Site id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(1).Columns(1).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.LinkID).ColumnName
             .HeaderText = "Link id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(1).Columns(2).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.Link).ColumnName
             .HeaderText = "Link"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(1).Columns(3).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.DateTime).ColumnName
             .HeaderText = "Date"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(1).Columns(4).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.Status).ColumnName
             .HeaderText = "Status"
             .Width = 120
         End With
@@ -106,66 +106,66 @@ Partial Public Class Form_Data
         DataGrid_Errors.TableStyles.Clear()
         _Dgs = New DataGridTableStyle
 
-        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(2).TableName
+        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).TableName
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(0).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.SiteID).ColumnName
             .HeaderText = "Site id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(1).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.LinkID).ColumnName
             .HeaderText = "Link id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(2).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.Page).ColumnName
             .HeaderText = "Page"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(3).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.Link).ColumnName
             .HeaderText = "Link"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(4).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.ErrorMessage).ColumnName
             .HeaderText = "Error message"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(5).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.DateTime).ColumnName
             .HeaderText = "Date"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(6).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.LinkPatternToFollow).ColumnName
             .HeaderText = "Link pattern to follow"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(7).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.LinkPatternToFind).ColumnName
             .HeaderText = "Link pattern to find"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(2).Columns(8).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.ErrorLevel).ColumnName
             .HeaderText = "Levels to seek"
             .Width = 120
         End With
@@ -176,38 +176,38 @@ Partial Public Class Form_Data
         DataGrid_Search.TableStyles.Clear()
         _Dgs = New DataGridTableStyle
 
-        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(3).TableName
+        _Dgs.MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).TableName
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(3).Columns(0).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.SiteID).ColumnName
             .HeaderText = "Site id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(3).Columns(1).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.LinkID).ColumnName
             .HeaderText = "Link id"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(3).Columns(2).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.Link).ColumnName
             .HeaderText = "Link"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(3).Columns(3).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.DateTime).ColumnName
             .HeaderText = "Date"
             .Width = 120
         End With
         _Dgs.GridColumnStyles.Add(_NewColStyle)
         _NewColStyle = New DataGridTextBoxColumn
         With _NewColStyle
-            .MappingName = _XmlDatabase.GetDataSet().Tables(3).Columns(4).ColumnName
+            .MappingName = _XmlDatabase.GetDataSet().Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.Status).ColumnName
             .HeaderText = "Status"
             .Width = 120
         End With
@@ -380,7 +380,7 @@ Partial Public Class Form_Data
     Private Sub DataGrid_Sites_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles DataGrid_Sites.Paint
         If _XmlDatabase Is Nothing Then Exit Sub
         If Not SitesCalculated Then
-            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Sites, 0)
+            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Sites, XmlDatabaseTables.Sites)
         End If
     End Sub
 
@@ -388,14 +388,14 @@ Partial Public Class Form_Data
     Private Sub DataGrid_Errors_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles DataGrid_Errors.Paint
         If _XmlDatabase Is Nothing Then Exit Sub
         If Not ErrorsCalculated Then
-            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Errors, 2)
+            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Errors, XmlDatabaseTables.Errors)
         End If
     End Sub
 
     Private Sub DataGrid_Links_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles DataGrid_Links.Paint
         If _XmlDatabase Is Nothing Then Exit Sub
         If Not LinksCalculated Then
-            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Links, 1)
+            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Links, XmlDatabaseTables.Links)
         End If
     End Sub
 
@@ -403,7 +403,7 @@ Partial Public Class Form_Data
     Private Sub DataGrid_Search_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles DataGrid_Search.Paint
         If _XmlDatabase Is Nothing Then Exit Sub
         If Not SearchCalculated Then
-            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Search, 3)
+            Me.SetDatagridColumnWidthByDrawSize(Me, e, _DataGrid_Search, XmlDatabaseTables.Search)
         End If
     End Sub
 

@@ -84,7 +84,7 @@ Partial Public Class Form_Data
         Try
             ' The path is built from the current working directory, not from the executable's
             ' folder. Any failure to open the file is shown to the user and not rethrown.
-            OpenWithDesktop(Environment.CurrentDirectory & "\help.chm")
+            OpenWithDesktop(Environment.CurrentDirectory & "\" & HELP_FILE_NAME)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Cannot open help file", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

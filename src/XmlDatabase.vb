@@ -132,7 +132,7 @@ Public Class XmlDatabase
     Private Sub Save()
         Try
             ' Search results are never written to the file; every save clears them.
-            _Dataset.Tables(3).Clear()
+            _Dataset.Tables(XmlDatabaseTables.Search).Clear()
             ' After this the saved data is the state that Revert returns to.
             _Dataset.AcceptChanges()
             _Dataset.WriteXmlSchema(_XmlSchemaFile)
@@ -169,31 +169,31 @@ Public Class XmlDatabase
                 .Tables(SITES).Columns.Add(LEVELS_TO_SEEK, Type.GetType("System.Int32"))
 
                 .Tables.Add(LINKS)
-                .Tables(1).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
-                .Tables(1).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
-                .Tables(1).Columns.Add(_LINK)
-                .Tables(1).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
-                .Tables(1).Columns.Add(_STATUS)
+                .Tables(XmlDatabaseTables.Links).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_LINK)
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_STATUS)
 
                 .Tables.Add(ERRORS)
-                .Tables(2).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
-                .Tables(2).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
-                .Tables(2).Columns.Add(PAGE)
-                .Tables(2).Columns.Add(_LINK)
-                .Tables(2).Columns.Add(ERROR_MESSAGE)
-                .Tables(2).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
-                .Tables(2).Columns.Add(LINK_PATTERN_TO_FOLLOW)
-                .Tables(2).Columns.Add(LINK_PATTERN_TO_FIND)
-                .Tables(2).Columns.Add(LEVELS_TO_SEEK, Type.GetType("System.Int32"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(PAGE)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(_LINK)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(ERROR_MESSAGE)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_PATTERN_TO_FOLLOW)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_PATTERN_TO_FIND)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LEVELS_TO_SEEK, Type.GetType("System.Int32"))
 
                 ' Search holds copies of links rows, including their linkid. So it has the
                 ' same columns as links and no auto-increment of its own.
                 .Tables.Add(SEARCH)
-                .Tables(3).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
-                .Tables(3).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
-                .Tables(3).Columns.Add(_LINK)
-                .Tables(3).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
-                .Tables(3).Columns.Add(_STATUS)
+                .Tables(XmlDatabaseTables.Search).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Search).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Search).Columns.Add(_LINK)
+                .Tables(XmlDatabaseTables.Search).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
+                .Tables(XmlDatabaseTables.Search).Columns.Add(_STATUS)
 
                 'create primary keys
                 Dim cols(0) As DataColumn 'array of columns
@@ -235,17 +235,17 @@ Public Class XmlDatabase
                 .Tables(SEARCH).Constraints.Add(fk)
 
                 'auto increments
-                .Tables(0).Columns(0).AutoIncrement = True
+                .Tables(XmlDatabaseTables.Sites).Columns(XmlDatabaseTableSitesColumns.SiteID).AutoIncrement = True
                 ' New sites, links and errors take their ids from these counters. Search rows
                 ' keep the id of the link they were copied from.
-                .Tables(1).Columns(1).AutoIncrement = True
-                .Tables(2).Columns(1).AutoIncrement = True
+                .Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.LinkID).AutoIncrement = True
+                .Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.LinkID).AutoIncrement = True
 
                 ' These are the link columns. A second link or error with the same link text
                 ' throws ConstraintException, which AddLink and AddError swallow.
-                .Tables(1).Columns(2).Unique = True
-                .Tables(2).Columns(3).Unique = True
-                .Tables(3).Columns(2).Unique = True
+                .Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.Link).Unique = True
+                .Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.Link).Unique = True
+                .Tables(XmlDatabaseTables.Search).Columns(XmlDatabaseTableSearchColumns.Link).Unique = True
 
                 'allownulls
                 .Tables(SITES).Columns(SITE_ID).AllowDBNull = False
@@ -291,15 +291,15 @@ Public Class XmlDatabase
     Public Sub AddEmptySite()
         Dim r As DataRow
         Try
-            r = _Dataset.Tables(0).NewRow
+            r = _Dataset.Tables(XmlDatabaseTables.Sites).NewRow
             With r
-                .Item(1) = "http://"
-                .Item(2) = "http://*"
-                .Item(3) = "*"
-                .Item(4) = 1
+                .Item(XmlDatabaseTableSitesColumns.Address) = "http://"
+                .Item(XmlDatabaseTableSitesColumns.LinkPatternToFollow) = "http://*"
+                .Item(XmlDatabaseTableSitesColumns.LinkPatternToFind) = "*"
+                .Item(XmlDatabaseTableSitesColumns.LevelsToSeek) = 1
             End With
 
-            _Dataset.Tables(0).Rows.Add(r)
+            _Dataset.Tables(XmlDatabaseTables.Sites).Rows.Add(r)
         Catch ex As Exception
             Dim ea As New XmlDatabaseErrorEventArgs(ex.Message)
             RaiseEvent _Error(Me, ea)
@@ -314,16 +314,16 @@ Public Class XmlDatabase
     Public Sub AddLink(ByVal SiteID As Long, ByVal Link As String, ByVal DateTime As DateTime, ByVal Status As String)
         Dim r As DataRow
         Try
-            r = _Dataset.Tables(1).NewRow
+            r = _Dataset.Tables(XmlDatabaseTables.Links).NewRow
 
             With r
-                .Item(0) = SiteID
-                .Item(2) = Link
-                .Item(3) = DateTime
-                .Item(4) = Status
+                .Item(XmlDatabaseTableLinksColumns.SiteID) = SiteID
+                .Item(XmlDatabaseTableLinksColumns.Link) = Link
+                .Item(XmlDatabaseTableLinksColumns.DateTime) = DateTime
+                .Item(XmlDatabaseTableLinksColumns.Status) = Status
             End With
 
-            _Dataset.Tables(1).Rows.Add(r)
+            _Dataset.Tables(XmlDatabaseTables.Links).Rows.Add(r)
         Catch ex As ConstraintException
             'link already exists
         Catch ex As Exception
@@ -342,20 +342,20 @@ Public Class XmlDatabase
                         ByVal LinkPatternToFind As String, ByVal ErrorLevel As Integer)
         Dim r As DataRow
         Try
-            r = _Dataset.Tables(2).NewRow
+            r = _Dataset.Tables(XmlDatabaseTables.Errors).NewRow
 
             With r
-                .Item(0) = SiteID
-                .Item(2) = Page
-                .Item(3) = Link
-                .Item(4) = ErrorMessage
-                .Item(5) = DateTime
-                .Item(6) = LinkPatternToFollow
-                .Item(7) = LinkPatternToFind
-                .Item(8) = ErrorLevel
+                .Item(XmlDatabaseTableErrorsColumns.SiteID) = SiteID
+                .Item(XmlDatabaseTableErrorsColumns.Page) = Page
+                .Item(XmlDatabaseTableErrorsColumns.Link) = Link
+                .Item(XmlDatabaseTableErrorsColumns.ErrorMessage) = ErrorMessage
+                .Item(XmlDatabaseTableErrorsColumns.DateTime) = DateTime
+                .Item(XmlDatabaseTableErrorsColumns.LinkPatternToFollow) = LinkPatternToFollow
+                .Item(XmlDatabaseTableErrorsColumns.LinkPatternToFind) = LinkPatternToFind
+                .Item(XmlDatabaseTableErrorsColumns.ErrorLevel) = ErrorLevel
             End With
 
-            _Dataset.Tables(2).Rows.Add(r)
+            _Dataset.Tables(XmlDatabaseTables.Errors).Rows.Add(r)
         Catch ex As ConstraintException
             'link already exists
         Catch ex As Exception
@@ -384,7 +384,7 @@ Public Class XmlDatabase
         Try
             ' Rows that were already accepted stay marked Deleted until AcceptChanges, so
             ' Revert can bring them back.
-            Dim rs() As DataRow = _Dataset.Tables(2).Select("siteid = " & _SiteID)
+            Dim rs() As DataRow = _Dataset.Tables(XmlDatabaseTables.Errors).Select("siteid = " & _SiteID)
             'first is 0
             For i As Integer = 0 To rs.GetUpperBound(0)
                 rs(i).Delete()
@@ -426,14 +426,14 @@ Public Class XmlDatabase
                 ' linkid is the primary key, so at most one row matches.
                 Dim rs() As DataRow = .Select("linkid = " & LinkIDToUpdate)
                 Select Case TableToUpdate
-                    Case 1
+                    Case XmlDatabaseTables.Links
                         If rs.GetUpperBound(0) > -1 Then
-                            rs(0).Item(4) = Status
+                            rs(0).Item(XmlDatabaseTableLinksColumns.Status) = Status
                         End If
-                    Case 2
-                    Case 3
+                    Case XmlDatabaseTables.Errors
+                    Case XmlDatabaseTables.Search
                         If rs.GetUpperBound(0) > -1 Then
-                            rs(0).Item(4) = Status
+                            rs(0).Item(XmlDatabaseTableSearchColumns.Status) = Status
                         End If
                 End Select
             End With
@@ -460,16 +460,16 @@ Public Class XmlDatabase
 
         Try
             'make a copy of the search table
-            ds.Tables.Add(_Dataset.Tables(3).Copy)
+            ds.Tables.Add(_Dataset.Tables(XmlDatabaseTables.Search).Copy)
 
             'find original table if link in copied table search table
             'and remove link
             Dim rs() As DataRow
             ' Ids are read from the copy because deleting a link cascades to its search row,
             ' and a deleted row's values can't be read.
-            For i As Integer = 0 To _Dataset.Tables(3).Rows.Count - 1
-                rs = _Dataset.Tables(1).Select("linkid = '" & _
-                                                    Convert.ToInt32(ds.Tables(0).Rows(i).Item(1)) & "'")
+            For i As Integer = 0 To _Dataset.Tables(XmlDatabaseTables.Search).Rows.Count - 1
+                rs = _Dataset.Tables(XmlDatabaseTables.Links).Select("linkid = '" & _
+                                                    Convert.ToInt32(ds.Tables(0).Rows(i).Item(XmlDatabaseTableSearchColumns.LinkID)) & "'")
                 rs(0).Delete()
             Next
             Dim e As New EventArgs
@@ -482,16 +482,16 @@ Public Class XmlDatabase
 
     Private Sub SearchLinks()
         Try
-            _Dataset.Tables(3).Clear()  'clear previous search
+            _Dataset.Tables(XmlDatabaseTables.Search).Clear()  'clear previous search
             ' Quotes are doubled so the expression stays one string literal. * and % in it act
             ' as LIKE wildcards, for example "*.pdf" finds links ending in .pdf. Results are
             ' ordered by link text.
-            Dim rs() As DataRow = _Dataset.Tables(1).Select("link LIKE '" & Replace(_Expression, "'", "''") & "'", ORDERBY)
+            Dim rs() As DataRow = _Dataset.Tables(XmlDatabaseTables.Links).Select("link LIKE '" & Replace(_Expression, "'", "''") & "'", ORDERBY)
             'first is 0
             For i As Integer = 0 To rs.GetUpperBound(0)
                 ' ImportRow keeps the linkid, which the search table's foreign key requires to
                 ' exist in links.
-                _Dataset.Tables(3).ImportRow(rs(i))
+                _Dataset.Tables(XmlDatabaseTables.Search).ImportRow(rs(i))
             Next
             Dim e As New EventArgs
             RaiseEvent SearchDone(Me, e)
@@ -510,7 +510,7 @@ Public Class XmlDatabase
         Dim ds As New DataSet
 
         Try
-            Dim rs() As DataRow = _Dataset.Tables(3).Select("link LIKE '" & Replace(_Expression, "'", "''") & "'", ORDERBY)
+            Dim rs() As DataRow = _Dataset.Tables(XmlDatabaseTables.Search).Select("link LIKE '" & Replace(_Expression, "'", "''") & "'", ORDERBY)
 
             'first is 0
             With ds
@@ -528,11 +528,11 @@ Public Class XmlDatabase
             Next
 
             'original table
-            _Dataset.Tables(3).Rows.Clear()
+            _Dataset.Tables(XmlDatabaseTables.Search).Rows.Clear()
 
             'first is 0
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
-                _Dataset.Tables(3).ImportRow(ds.Tables(0).Rows(i))
+                _Dataset.Tables(XmlDatabaseTables.Search).ImportRow(ds.Tables(0).Rows(i))
             Next
             ds = Nothing
             Dim e As New EventArgs
@@ -635,18 +635,18 @@ Public Class XmlDatabase
             .readXmlSchema(_XmlSchemaFile)
             .readXml(_DatabaseFileToImport)
             ' Search results in the imported file are dropped.
-            .Tables(3).clear
+            .Tables(XmlDatabaseTables.Search).clear
             .AcceptChanges()
             End with
 
             'find max id in existing database
-            rs = _Dataset.Tables(0).Select("siteid = MAX(siteid)")
+            rs = _Dataset.Tables(XmlDatabaseTables.Sites).Select("siteid = MAX(siteid)")
 
             'if not empty
-            If rs.GetUpperBound(0) > -1 Then max = Convert.ToInt64(rs(0).Item(0))
+            If rs.GetUpperBound(0) > -1 Then max = Convert.ToInt64(rs(0).Item(XmlDatabaseTableSitesColumns.SiteID))
 
             'find sites
-            rs = dsTemp.Tables(0).Select("siteid > -1")
+            rs = dsTemp.Tables(XmlDatabaseTables.Sites).Select("siteid > -1")
 
             ' With no existing sites, max stays 0 and the first imported site gets 1. Example:
             ' existing max 7 and file sites 3 and 5 become 8 and 9, with oldSiteIDs holding {3,
@@ -657,44 +657,44 @@ Public Class XmlDatabase
             If rs.GetUpperBound(0) > -1 Then
                 For i = 0 To rs.GetUpperBound(0)
                     'add site to existing database
-                    r = _Dataset.Tables(0).NewRow
+                    r = _Dataset.Tables(XmlDatabaseTables.Sites).NewRow
 
                     r.ItemArray = rs(i).ItemArray
                     ReDim Preserve oldSiteIDs(i)
                     ReDim Preserve newSiteIDs(i)
-                    oldSiteIDs(i) = Convert.ToInt64(r.Item(0))
+                    oldSiteIDs(i) = Convert.ToInt64(r.Item(XmlDatabaseTableSitesColumns.SiteID))
                     max += 1
                     newSiteIDs(i) = max
-                    r.Item(0) = max
+                    r.Item(XmlDatabaseTableSitesColumns.SiteID) = max
 
-                    _Dataset.Tables(0).Rows.Add(r)
+                    _Dataset.Tables(XmlDatabaseTables.Sites).Rows.Add(r)
                 Next
             End If
 
             'find errors
-            rs = dsTemp.Tables(2).Select("linkid > -1", ORDERBY)
+            rs = dsTemp.Tables(XmlDatabaseTables.Errors).Select("linkid > -1", ORDERBY)
 
             If rs.GetUpperBound(0) > -1 Then
                 For i = 0 To rs.GetUpperBound(0)
                     'add error to existing database
                     Try
-                        r = _Dataset.Tables(2).NewRow
+                        r = _Dataset.Tables(XmlDatabaseTables.Errors).NewRow
 
                         ' A siteid missing from the mapping gives index -1, which throws out
                         ' of the whole import, not just this row.
                         r.ItemArray = rs(i).ItemArray
 
                         'get new corresponding id
-                        r.Item(0) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(0))))
+                        r.Item(XmlDatabaseTableErrorsColumns.SiteID) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(XmlDatabaseTableErrorsColumns.SiteID))))
 
                         'get new unique linkid
                         'so that there are no conflicts
-                        r.Item(1) = _ErrorsMaxLinkID + i
+                        r.Item(XmlDatabaseTableErrorsColumns.LinkID) = _ErrorsMaxLinkID + i
 
                         ' Ids are _ErrorsMaxLinkID plus the position in link order, for
                         ' example 500, 501, 502 for a maximum of 500. An error whose link
                         ' already exists is dropped, but its number is still used up.
-                        _Dataset.Tables(2).Rows.Add(r)
+                        _Dataset.Tables(XmlDatabaseTables.Errors).Rows.Add(r)
                     Catch ex As ConstraintException
                         'row already exists
                     End Try
@@ -702,37 +702,37 @@ Public Class XmlDatabase
             End If
 
 
-            dsTemp.Tables(2).Clear()
+            dsTemp.Tables(XmlDatabaseTables.Errors).Clear()
             dsTemp.AcceptChanges()
 
             'find links
-            rs = dsTemp.Tables(1).Select("linkid > -1", ORDERBY)
+            rs = dsTemp.Tables(XmlDatabaseTables.Links).Select("linkid > -1", ORDERBY)
 
             If rs.GetUpperBound(0) > -1 Then
                 For i = 0 To rs.GetUpperBound(0)
                     'add link to existing database
                     Try
-                        r = _Dataset.Tables(1).NewRow
+                        r = _Dataset.Tables(XmlDatabaseTables.Links).NewRow
 
                         r.ItemArray = rs(i).ItemArray
 
                         'get new corresponding id
-                        r.Item(0) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(0))))
+                        r.Item(XmlDatabaseTableLinksColumns.SiteID) = newSiteIDs(Array.IndexOf(oldSiteIDs, Convert.ToInt64(r.Item(XmlDatabaseTableLinksColumns.SiteID))))
 
                         'get new unique linkid
                         'so that there are no conflicts
-                        r.Item(1) = _LinksMaxLinkID + i
+                        r.Item(XmlDatabaseTableLinksColumns.LinkID) = _LinksMaxLinkID + i
 
                         ' Same numbering from _LinksMaxLinkID. A duplicate link is dropped and
                         ' leaves a gap.
-                        _Dataset.Tables(1).Rows.Add(r)
+                        _Dataset.Tables(XmlDatabaseTables.Links).Rows.Add(r)
                     Catch ex As ConstraintException
                         'row already exists
                     End Try
                 Next
             End If
 
-            dsTemp.Tables(1).Clear()
+            dsTemp.Tables(XmlDatabaseTables.Links).Clear()
             dsTemp.AcceptChanges()
 
             'has changes clear search table
@@ -763,11 +763,11 @@ Public Class XmlDatabase
         Dim optimizeErrors, optimizeLinks As Boolean
 
         'check if data exists
-        rs = _Dataset.Tables(2).Select("linkid > " & _ErrorsMaxLinkID - 1)
+        rs = _Dataset.Tables(XmlDatabaseTables.Errors).Select("linkid > " & _ErrorsMaxLinkID - 1)
         ' & binds looser than -, so with ErrorsMaxLinkID 500 the filter is "linkid > 499".
         If rs.GetUpperBound(0) > -1 Then optimizeErrors = True
 
-        rs = _Dataset.Tables(1).Select("linkid > " & _LinksMaxLinkID - 1)
+        rs = _Dataset.Tables(XmlDatabaseTables.Links).Select("linkid > " & _LinksMaxLinkID - 1)
         If rs.GetUpperBound(0) > -1 Then optimizeLinks = True
 
         If optimizeErrors OrElse optimizeLinks Then
@@ -778,35 +778,35 @@ Public Class XmlDatabase
                 ' main dataset. These tables have no keys, so ids can be rewritten freely.
                 .Tables.Add(SITES)
                 .Tables.Add(LINKS)
-                .Tables(1).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
-                .Tables(1).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
-                .Tables(1).Columns.Add(_LINK)
-                .Tables(1).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
-                .Tables(1).Columns.Add(_STATUS)
+                .Tables(XmlDatabaseTables.Links).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_LINK)
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
+                .Tables(XmlDatabaseTables.Links).Columns.Add(_STATUS)
                 .Tables.Add(ERRORS)
-                .Tables(2).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
-                .Tables(2).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
-                .Tables(2).Columns.Add(PAGE)
-                .Tables(2).Columns.Add(_LINK)
-                .Tables(2).Columns.Add(ERROR_MESSAGE)
-                .Tables(2).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
-                .Tables(2).Columns.Add(LINK_PATTERN_TO_FOLLOW)
-                .Tables(2).Columns.Add(LINK_PATTERN_TO_FIND)
-                .Tables(2).Columns.Add(LEVELS_TO_SEEK, Type.GetType("System.Int32"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(SITE_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_ID, Type.GetType("System.Int64"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(PAGE)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(_LINK)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(ERROR_MESSAGE)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(_DATETIME, Type.GetType("System.DateTime"))
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_PATTERN_TO_FOLLOW)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LINK_PATTERN_TO_FIND)
+                .Tables(XmlDatabaseTables.Errors).Columns.Add(LEVELS_TO_SEEK, Type.GetType("System.Int32"))
             End With
 
             'find errors data if errors table was modified
             If optimizeErrors Then
                 'find non empty rows
-                rs = _Dataset.Tables(2).Select("linkid > -1", ORDERBY)
+                rs = _Dataset.Tables(XmlDatabaseTables.Errors).Select("linkid > -1", ORDERBY)
 
                 If rs.GetUpperBound(0) > -1 Then
                     'add data to temporary table
                     For i = 0 To rs.GetUpperBound(0)
                         ' The table starts empty, so the row just imported is Rows(i).
-                        dsTemp.Tables(2).ImportRow(rs(i))
+                        dsTemp.Tables(XmlDatabaseTables.Errors).ImportRow(rs(i))
                         'update temporary tables primary key so it's incrementable
-                        dsTemp.Tables(2).Rows(i).Item(1) = i
+                        dsTemp.Tables(XmlDatabaseTables.Errors).Rows(i).Item(XmlDatabaseTableErrorsColumns.LinkID) = i
                     Next
                 End If
 
@@ -814,41 +814,41 @@ Public Class XmlDatabase
                 dsTemp.AcceptChanges()
 
                 'clear scheme and original data
-                _Dataset.Tables(2).Clear()
+                _Dataset.Tables(XmlDatabaseTables.Errors).Clear()
 
                 'reset auto increment
-                _Dataset.Tables(2).Columns(1).AutoIncrementSeed = 0
+                _Dataset.Tables(XmlDatabaseTables.Errors).Columns(XmlDatabaseTableErrorsColumns.LinkID).AutoIncrementSeed = 0
 
                 'find non empty rows
-                rs = dsTemp.Tables(2).Select("linkid > -1", ORDERBY)
+                rs = dsTemp.Tables(XmlDatabaseTables.Errors).Select("linkid > -1", ORDERBY)
 
                 'add data to original scheme row by row
                 If rs.GetUpperBound(0) > -1 Then
                     ' No other table refers to error ids, so errors can be rebuilt without
                     ' touching search.
                     For i = 0 To rs.GetUpperBound(0)
-                        r = _Dataset.Tables(2).NewRow
+                        r = _Dataset.Tables(XmlDatabaseTables.Errors).NewRow
                         r.ItemArray = rs(i).ItemArray
-                        _Dataset.Tables(2).Rows.Add(r)
+                        _Dataset.Tables(XmlDatabaseTables.Errors).Rows.Add(r)
                     Next
                 End If
 
                 'clear temporary tables
-                dsTemp.Tables(2).Clear()
+                dsTemp.Tables(XmlDatabaseTables.Errors).Clear()
                 dsTemp.AcceptChanges()
             End If
 
             'find links data if links table was modified
             If optimizeLinks Then
                 'find non empty rows
-                rs = _Dataset.Tables(1).Select("linkid > -1", ORDERBY)
+                rs = _Dataset.Tables(XmlDatabaseTables.Links).Select("linkid > -1", ORDERBY)
 
                 If rs.GetUpperBound(0) > -1 Then
                     'add data and temporary tables
                     For i = 0 To rs.GetUpperBound(0)
-                        dsTemp.Tables(1).ImportRow(rs(i))
+                        dsTemp.Tables(XmlDatabaseTables.Links).ImportRow(rs(i))
                         'update temporary tables primary key so it's incrementable
-                        dsTemp.Tables(1).Rows(i).Item(1) = i
+                        dsTemp.Tables(XmlDatabaseTables.Links).Rows(i).Item(XmlDatabaseTableLinksColumns.LinkID) = i
                     Next
                 End If
 
@@ -856,32 +856,32 @@ Public Class XmlDatabase
                 dsTemp.AcceptChanges()
 
                 'clear scheme data and search data
-                _Dataset.Tables(3).Clear()
+                _Dataset.Tables(XmlDatabaseTables.Search).Clear()
                 ' Search rows point to the old link ids through the foreign key, so they are
                 ' cleared before the links they refer to. Site ids are kept, so links still
                 ' match their sites.
-                _Dataset.Tables(1).Clear()
+                _Dataset.Tables(XmlDatabaseTables.Links).Clear()
 
                 'reset auto increment
-                _Dataset.Tables(1).Columns(1).AutoIncrementSeed = 0
+                _Dataset.Tables(XmlDatabaseTables.Links).Columns(XmlDatabaseTableLinksColumns.LinkID).AutoIncrementSeed = 0
 
                 'find non empty rows
-                rs = dsTemp.Tables(1).Select("linkid > -1", ORDERBY)
+                rs = dsTemp.Tables(XmlDatabaseTables.Links).Select("linkid > -1", ORDERBY)
 
                 'add data to original scheme row by row
                 If rs.GetUpperBound(0) > -1 Then
                     ' The explicit ids replace the auto-increment values. For example, three
                     ' links sorted "a", "b", "c" get 0, 1, 2.
                     For i = 0 To rs.GetUpperBound(0)
-                        r = _Dataset.Tables(1).NewRow
+                        r = _Dataset.Tables(XmlDatabaseTables.Links).NewRow
                         r.ItemArray = rs(i).ItemArray
-                        _Dataset.Tables(1).Rows.Add(r)
+                        _Dataset.Tables(XmlDatabaseTables.Links).Rows.Add(r)
                     Next
                 End If
             End If
 
             'clear temporary tables
-            dsTemp.Tables(1).Clear()
+            dsTemp.Tables(XmlDatabaseTables.Links).Clear()
             dsTemp.AcceptChanges()
         End If
 
@@ -897,7 +897,7 @@ Public Class XmlDatabase
     ''' </summary>
     Public Function ExportSearchResults() As DataTable
 
-        Return _Dataset.Tables(3).Copy
+        Return _Dataset.Tables(XmlDatabaseTables.Search).Copy
 
     End Function
 
