@@ -377,7 +377,7 @@ INITLOOP:
     End Function
 
     Private Function FindAndReplaceLinks(ByVal TextFile As String, ByVal FileIndex As Integer) As String
-        Dim newHTML, tempHTML, Link, LinkPart1, RelLink, _FindArray(0), _ReplaceArray(0), Ref, LinkFragment, LocalLink, AbsLink As String, PathParts() As String, LinkEndIndex, LinkIndexHRef, LinkIndexScr, LinkIndexJavascript, _ScriptStart, _ArrayIndex, _SpaceIndex, _FindIndex, x, LastStartTagIndex As Integer, AbsUri, OriginUri As System.Uri
+        Dim newHTML, tempHTML, Link, RootLinkAttribute, RelLink, _FindArray(0), _ReplaceArray(0), Ref, LinkFragment, LocalLink, AbsLink As String, PathParts() As String, LinkEndIndex, LinkIndexHRef, LinkIndexScr, LinkIndexJavascript, _ScriptStart, _ArrayIndex, _SpaceIndex, _FindIndex, x, LastStartTagIndex As Integer, AbsUri, OriginUri As System.Uri
         tempHTML = TextFile
         ' The link indexes start at 0, so the loop always runs at least once. It ends when the
         ' remaining text holds no href=, src= or javascript:openwindow(' at all.
@@ -404,7 +404,7 @@ INITLOOP:
                             ' The whole attribute text becomes the search key because a bare "/"
                             ' would match the first slash anywhere in the page during the replace
                             ' pass.
-                            If Link = "/" Then LinkPart1 = "href=" & Chr(34) & "/" & Chr(34) : GoTo CheckCtrl
+                            If Link = "/" Then RootLinkAttribute = "href=" & Chr(34) & "/" & Chr(34) : GoTo CheckCtrl
                         Else
                             Link = ""
                             GoTo CheckCtrl
@@ -413,7 +413,7 @@ INITLOOP:
                         TextFile = TextFile.Substring(1, TextFile.Length - 1)
                         If TextFile.IndexOf("'") > -1 AndAlso TextFile.IndexOf("'") < LinkEndIndex Then
                             Link = TextFile.Substring(0, TextFile.IndexOf("'"))
-                            If Link = "/" Then LinkPart1 = "href=" & Chr(39) & "/" & Chr(39) : GoTo CheckCtrl
+                            If Link = "/" Then RootLinkAttribute = "href=" & Chr(39) & "/" & Chr(39) : GoTo CheckCtrl
                         Else
                             Link = ""
                             GoTo CheckCtrl
@@ -425,11 +425,11 @@ INITLOOP:
                             If LinkEndIndex > -1 Then
                                 If LinkEndIndex > _SpaceIndex AndAlso _SpaceIndex > -1 Then
                                     Link = TextFile.Substring(0, _SpaceIndex)
-                                    If Link = "/" Then LinkPart1 = "href=" & "/"
+                                    If Link = "/" Then RootLinkAttribute = "href=" & "/"
                                     GoTo CheckCtrl
                                 Else
                                     Link = TextFile.Substring(0, LinkEndIndex)
-                                    If Link = "/" Then LinkPart1 = "href=" & "/"
+                                    If Link = "/" Then RootLinkAttribute = "href=" & "/"
                                     GoTo CheckCtrl
                                 End If
                             End If
@@ -552,12 +552,12 @@ CheckCtrl:
                             Next
                         End If
                         _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = RelLink
-                        If LinkPart1 = "" Then
+                        If RootLinkAttribute = "" Then
                             _FindArray(_FindArray.GetUpperBound(0)) = Link
                         Else
-                            _FindArray(_FindArray.GetUpperBound(0)) = LinkPart1
-                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = LinkPart1.Replace("/", RelLink)
-                            LinkPart1 = ""
+                            _FindArray(_FindArray.GetUpperBound(0)) = RootLinkAttribute
+                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = RootLinkAttribute.Replace("/", RelLink)
+                            RootLinkAttribute = ""
                         End If
                         ReDim Preserve _ReplaceArray(_ReplaceArray.GetUpperBound(0) + 1)
                         ReDim Preserve _FindArray(_FindArray.GetUpperBound(0) + 1)
@@ -565,12 +565,12 @@ CheckCtrl:
                         ' A link that was not downloaded is replaced with its absolute URL, so it
                         ' still works from the saved copy.
                         _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = AbsUri.AbsoluteUri
-                        If LinkPart1 = "" Then
+                        If RootLinkAttribute = "" Then
                             _FindArray(_FindArray.GetUpperBound(0)) = Link
                         Else
-                            _FindArray(_FindArray.GetUpperBound(0)) = LinkPart1
-                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = LinkPart1.Replace("/", AbsUri.AbsoluteUri)
-                            LinkPart1 = ""
+                            _FindArray(_FindArray.GetUpperBound(0)) = RootLinkAttribute
+                            _ReplaceArray(_ReplaceArray.GetUpperBound(0)) = RootLinkAttribute.Replace("/", AbsUri.AbsoluteUri)
+                            RootLinkAttribute = ""
                         End If
                         ReDim Preserve _ReplaceArray(_ReplaceArray.GetUpperBound(0) + 1)
                         ReDim Preserve _FindArray(_FindArray.GetUpperBound(0) + 1)

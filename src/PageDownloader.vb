@@ -264,7 +264,7 @@ Partial Public Class PageDownloader
     ''' </summary>
     Private Sub ThreadMessageHandler(ByVal sender As Object, ByVal e As ThreadingPageDownloaderMessageEventArgs)
         Dim x As Integer
-        Dim TmpTotalUrls As Long
+        Dim HitCount As Long
         Dim FoundArgs As PageDownloaderFoundEventArgs
 
         ' Add what needs to be added
@@ -310,15 +310,15 @@ Partial Public Class PageDownloader
         SyncLock (lockUrlArray)
             ' The hit total is distinct repeated urls plus distinct repeated found items; for
             ' example, upper bounds of 3 and 2 give 5.
-            TmpTotalUrls = HitTableUrlArray.GetUpperBound(0)
+            HitCount = HitTableUrlArray.GetUpperBound(0)
         End SyncLock
         SyncLock (lockFoundItems)
-            TmpTotalUrls = TmpTotalUrls + HitTableFoundItems.GetUpperBound(0)
+            HitCount = HitCount + HitTableFoundItems.GetUpperBound(0)
         End SyncLock
 
         ' RaiseEvent runs subscribers synchronously on the thread running this handler; nothing
         ' here marshals to the UI thread.
-        RaiseEvent Progress(Me, New PageDownloaderProgressEventArgs(_DownloaderID, DownloadCounter, LevelLastIndex - PriorLevelLastIndex, CurrentLevel, _TotalLevels, TmpTotalUrls))
+        RaiseEvent Progress(Me, New PageDownloaderProgressEventArgs(_DownloaderID, DownloadCounter, LevelLastIndex - PriorLevelLastIndex, CurrentLevel, _TotalLevels, HitCount))
 
         SyncLock (lockFoundItems)
             ' The upper bound equals the number of unique found items because of the trailing
@@ -330,7 +330,7 @@ Partial Public Class PageDownloader
 
     Private Sub ThreadErrorHandler(ByVal sender As Object, ByVal e As ThreadingPageDownloaderErrorEventArgs)
         Dim ErrorArgs As PageDownloaderErrorEventArgs
-        Dim TmpTotalUrls As Long
+        Dim HitCount As Long
 
         SyncLock (lockErrors)
             Errors(Errors.GetUpperBound(0)).ErrorMessage = e.GetErrorMessage
@@ -347,13 +347,13 @@ Partial Public Class PageDownloader
         ' Failed pages advance the download counter just like successful ones.
         System.Threading.Interlocked.Increment(DownloadCounter)
         SyncLock (lockUrlArray)
-            TmpTotalUrls = HitTableUrlArray.GetUpperBound(0)
+            HitCount = HitTableUrlArray.GetUpperBound(0)
         End SyncLock
         SyncLock (lockFoundItems)
-            TmpTotalUrls = TmpTotalUrls + HitTableFoundItems.GetUpperBound(0)
+            HitCount = HitCount + HitTableFoundItems.GetUpperBound(0)
         End SyncLock
 
-        RaiseEvent Progress(Me, New PageDownloaderProgressEventArgs(_DownloaderID, DownloadCounter, LevelLastIndex - PriorLevelLastIndex, CurrentLevel, _TotalLevels, TmpTotalUrls))
+        RaiseEvent Progress(Me, New PageDownloaderProgressEventArgs(_DownloaderID, DownloadCounter, LevelLastIndex - PriorLevelLastIndex, CurrentLevel, _TotalLevels, HitCount))
     End Sub
 
 End Class

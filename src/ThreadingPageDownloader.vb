@@ -66,7 +66,7 @@ Public Class ThreadingPageDownloader
             ' fetches nothing and raises no event.
             _BaseUrl = New Uri(BaseUrl)
             UriCheck = True
-        Catch eUriFormatException As Exception
+        Catch ex As Exception
             ' Do nothing
         End Try
 
@@ -458,7 +458,7 @@ Public Class ThreadingPageDownloader
                 Link = myUri.AbsoluteUri.Replace(myUri.Fragment, "")
             End If
 
-            Link = myUri.AbsoluteUri.ToString
+            Link = myUri.AbsoluteUri
             If Link.ToLower Like "http://*" AndAlso Link.ToLower Like _LinkPatternToFollow.ToLower AndAlso _SaveUrlArray AndAlso (Array.IndexOf(_HitTableUrlArray, Link) = -1) AndAlso Array.IndexOf(UrlArray, Link) = -1 Then
                 UrlArray(UrlArray.GetUpperBound(0)) = Link
 
@@ -504,7 +504,7 @@ Public Class ThreadingPageDownloader
                 Link = myUri.AbsoluteUri.Replace(myUri.Fragment, "")
             End If
 
-            Link = myUri.AbsoluteUri.ToString
+            Link = myUri.AbsoluteUri
 
             ' Built for every link. An invalid follow pattern throws inside the Try, so no links
             ' are followed.
